@@ -167,15 +167,15 @@ Public Class XenTaskListener
         If Session Is Nothing Then Exit Sub
         While True
             Try
-                _TaskStatus = Task.get_status(Session, _Task)
+                _TaskStatus = XenAPI.Task.get_status(Session, _Task)
                 Select Case _TaskStatus
                     Case XenAPI.task_status_type.pending
                         ' The server reports a fraction, so 0.42 becomes 42.
-                        _Progress = Task.get_progress(Session, _Task) * 100
+                        _Progress = XenAPI.Task.get_progress(Session, _Task) * 100
                         ' just update the progressbar
                         If AutoResolveHostProperties = True AndAlso hostdictionary.Count = 0 Then ResolveHostProperties(Session)
                     Case XenAPI.task_status_type.success
-                        _Progress = Task.get_progress(Session, _Task)
+                        _Progress = XenAPI.Task.get_progress(Session, _Task)
                         ' Success...
                         Exit While
                     Case XenAPI.task_status_type.cancelling
@@ -183,7 +183,7 @@ Public Class XenTaskListener
                     Case XenAPI.task_status_type.cancelled
                         Exit While
                     Case XenAPI.task_status_type.failure
-                        Dim errors() As String = Task.get_error_info(Session, _Task)
+                        Dim errors() As String = XenAPI.Task.get_error_info(Session, _Task)
                         Dim err As New XenAPI.Failure(errors)
                         ' The message box is modal on this listener thread, so task destruction,
                         ' logout and TaskGone wait until the user closes it.
@@ -205,7 +205,7 @@ Public Class XenTaskListener
         Try
             ' The task is destroyed after every terminal state, so its status and error info
             ' cannot be queried afterwards.
-            If _Task Is Nothing = False Then Task.destroy(Session, _Task)
+            If _Task Is Nothing = False Then XenAPI.Task.destroy(Session, _Task)
         Catch ex As Exception
 
         End Try

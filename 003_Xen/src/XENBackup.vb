@@ -20,6 +20,7 @@ Public Class XENBackup
 
     Public Event BackupCompleted(ByVal sender As Object, ByVal e As BackupCompletedEventArgs)
     Public Event BackupStarted(ByVal sender As Object, ByVal e As BackupStartedEventArgs)
+    Public Event BackupProgress(ByVal sender As Object, ByVal e As BackupProgressEventArgs)
     Public Event BackupException(ByVal sender As XENBackup, ByVal e As XENBackupException)
 
 
@@ -34,7 +35,7 @@ Public Class XENBackup
     Private _CurrentXenTaskID As String = String.Empty
     Private _Status As [Interface].ThreadInstanceStatus = [Interface].ThreadInstanceStatus.Unknown
 
-    Public ReadOnly Property XenTaskRef() As String Implements [Interface].IThreadInstance.XenTaskRef
+    Public ReadOnly Property CurrentXenTaskID() As String Implements [Interface].IThreadInstance.XenTaskRef
         Get
             Return _CurrentXenTaskID
         End Get
@@ -437,7 +438,7 @@ Public Class XENBackup
 
                         RaiseEvent DebugMessage(Me, " > Starte Download...")
                         Try
-                            ' The task ref is exposed through XenTaskRef only while the download
+                            ' The task ref is exposed through CurrentXenTaskID only while the download
                             ' runs, and is cleared right after.
                             Me._CurrentXenTaskID = XenTask.opaque_ref
                             Me.Exporter.UUID = snapShotUUID
@@ -1237,6 +1238,7 @@ Public Class XENBackup
 
         End If
         Arg.Cancel = Exporter.Cancel
+        RaiseEvent BackupProgress(Me, Arg)
         If Arg.Cancel Then Exporter.Cancel = True
     End Sub
 #End Region
@@ -1250,6 +1252,24 @@ Public Class XENBackup
         VMBackupComplete = 0
         VMBackupMeta = 10
         PoolBackupMeta = 50
+        ' Names the callers use for the same values.
+        Undefined = Unknown
+        BackupType_Unkown = Unknown
+        backup = VMBackupComplete
+        BACKUPTYPE_XVA = VMBackupComplete
+        HotSnapShot = VMBackupComplete
+        Export = VMBackupComplete
+        BackupType_VM = VMBackupComplete
+        backup_Meta_data = VMBackupMeta
+        BACKUPTYPE_XVM = VMBackupMeta
+        XenServerSnapShot = VMBackupMeta
+        Delta = VMBackupMeta
+        BackupType_MetaData = VMBackupMeta
+        backup_Pool_metadata = PoolBackupMeta
+        BACKUPTYPE_XVA_POOL = PoolBackupMeta
+        XenServerPoolMetadata = PoolBackupMeta
+        PoolMetadata = PoolBackupMeta
+        BackupType_Pool = PoolBackupMeta
     End Enum
 
 End Class

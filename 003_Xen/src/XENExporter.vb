@@ -22,7 +22,7 @@ Public Class XENExporter
     Event DownloadDone(ByVal FileName As String)
     Event DownloadCancel(ByVal ByUser As Boolean, ByVal ex As System.Exception)
 
-    Dim crc As New ICSharpCode.SharpZipLib.Checksums.Crc32
+    Dim crc As New ICSharpCode.SharpZipLib.Checksum.Crc32
     Dim ZipEntry As ICSharpCode.SharpZipLib.Zip.ZipEntry
     Public ZipOutputStream As ICSharpCode.SharpZipLib.Zip.ZipOutputStream
     Public Cancel As Boolean = False

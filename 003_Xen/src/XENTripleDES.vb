@@ -6,7 +6,7 @@ Imports System.Text
 Imports System.Security.Cryptography
 Imports System.IO
 
-Friend Class XENTripleDES
+Public Class XENTripleDES
     ' Use TripleDES provider
     Private m_des As New TripleDESCryptoServiceProvider
     Private m_utf8 As New UTF8Encoding

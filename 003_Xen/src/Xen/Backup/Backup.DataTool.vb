@@ -25,6 +25,25 @@ Public Class DataTool
         Abgebrochen
         Running
         Geplant
+        ' Names the callers use for the same values.
+        Done = Abgeschlossen
+        Finished = Abgeschlossen
+        enJobStatus_Finished = Abgeschlossen
+        Failed = Fehlerhaft
+        enJobStatus_Failed = Fehlerhaft
+        enJobStatus_Warning = Fehlerhaft
+        Canceled = Abgebrochen
+        Aborted = Abgebrochen
+        enJobStatus_Aborted = Abgebrochen
+        aktiverJobAbgebrochen = Abgebrochen
+        AktiverJob = Running
+        enJobStatus_Working = Running
+        Waiting = Geplant
+        Paused = Geplant
+        jsReady = Geplant
+        geplanterJob = Geplant
+        JobStatus_New = Geplant
+        enJobStatus_Inactive = Geplant
     End Enum
 
     ''' <summary>
@@ -34,6 +53,11 @@ Public Class DataTool
         Unknown
         success
         failed
+        ' Names the callers use for the same values.
+        nicht_bekannt = Unknown
+        NoInfo = Unknown
+        ohneFehler = success
+        Fehler = failed
     End Enum
 
     Private m_ConnectionString As String
@@ -537,6 +561,8 @@ Public Class DataTool
             ' Placeholders bind by position; the names JobStatus1 and JobStatus2 are only labels.
             ' Both running and planned jobs of the given type are removed.
             Dim cmd As New SQLiteCommand("DELETE FROM Jobs WHERE ((JobStatus=?) OR (JobStatus=?)) AND (JobType=?)", Cnn)
+            ' eAll matches every job type.
+            If JobType = eJobTypes.eAll Then cmd.CommandText = "DELETE FROM Jobs WHERE (JobStatus=?) OR (JobStatus=?)"
             cmd.Parameters.Add("JobStatus1", DbType.Int32).Value = eJobStatus.Running
             cmd.Parameters.Add("JobStatus2", DbType.Int32).Value = eJobStatus.Geplant
             cmd.Parameters.Add("JobType", DbType.Int32).Value = JobType
@@ -583,6 +609,7 @@ Public Class DataTool
                 Cnn.Open()
             End If
             Dim cmd As New SQLiteCommand("UPDATE Jobs SET JobStatus=? WHERE JobStatus=? AND JobType=?", Cnn)
+            If JobType = eJobTypes.eAll Then cmd.CommandText = "UPDATE Jobs SET JobStatus=? WHERE JobStatus=?"
             cmd.Parameters.Add("NewStatus", DbType.Int32).Value = NewStatus
             cmd.Parameters.Add("OldStatus", DbType.Int32).Value = eJobStatus.Running
             cmd.Parameters.Add("JobType", DbType.Int32).Value = JobType
@@ -1520,6 +1547,13 @@ Public Class DataTool
                 ' other SQLite error, such as an existing table, returns False without stopping
                 ' the list. New steps go at the end.
                 Try
+                    ' The base tables, for a new database file.
+                    ExecuteCommand("CREATE TABLE [main].[Servers] (ID INTEGER PRIMARY KEY AUTOINCREMENT, DisplayName TEXT, ServerName TEXT NOT NULL, ServerPort INTEGER NOT NULL, ServerUserName TEXT NOT NULL, ServerPassword TEXT, PoolServers TEXT)")
+                    ExecuteCommand("CREATE TABLE [main].[VirtualMachines] (ID INTEGER PRIMARY KEY AUTOINCREMENT, DisplayName TEXT, ServerID INTEGER, UUID TEXT)")
+                    ExecuteCommand("CREATE TABLE [main].[Scheduler] (ID INTEGER PRIMARY KEY AUTOINCREMENT, DisplayName TEXT, ServerID INTEGER, UUID TEXT NOT NULL DEFAULT '', VirtualMachineID INTEGER NOT NULL DEFAULT 0, Enabled INTEGER, Compress INTEGER, CompressLevel INTEGER, FileSavePath TEXT, FileSavePathSub TEXT, StartDatum DATETIME, NextBackupDate DATETIME, LastBackupDate DATETIME, Pattern TEXT, ScheduleType INTEGER, VersionCount INTEGER DEFAULT 0, BackupType INTEGER, KeepSubFolder INTEGER, SubFolderName TEXT, laststatus INTEGER)")
+                    ExecuteCommand("CREATE TABLE [main].[Jobs] (ID INTEGER PRIMARY KEY AUTOINCREMENT, TaskID INTEGER, UUID TEXT, ServerID INTEGER, MachineID INTEGER, MachineName TEXT, ServerName TEXT, DisplayName TEXT, StartDatum DATETIME, EndDatum DATETIME, JobType INTEGER, JobStatus INTEGER, FileName TEXT, Compress INTEGER, JobExportFileName TEXT, Parameters TEXT)")
+                    ExecuteCommand("CREATE TABLE [main].[JobProgress] (JobID INTEGER, TaskID INTEGER, StartDatum DATETIME, TotalSize TEXT, SavedSize TEXT, CurrentSize TEXT, ThreadGUID TEXT, TaskUUID TEXT)")
+                    ExecuteCommand("CREATE TABLE [main].[SchedulerLog] (TaskID INTEGER, EventName TEXT, LoggingDate DATETIME, Subject TEXT, Message TEXT, ErrorCode INTEGER, ErrorLevel TEXT)")
                     ExecuteCommand("ALTER TABLE [main].[Scheduler] ADD COLUMN `laststatus` INT")
                     ExecuteCommand("CREATE TABLE [main].[GlobalSettings] (id INTEGER NULL, name TEXT NULL, value TEXT NULL)")
                     ExecuteCommand("CREATE TABLE [main].[KnownXenServers] (poolid INTEGER NULL, server_ip TEXT NULL, server_version TEXT NULL, server_uuid TEXT NOT NULL, server_name TEXT NULL, server_desc TEXT NULL, lastknown DATE NOT NULL)")

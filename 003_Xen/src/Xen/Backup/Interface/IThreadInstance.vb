@@ -7,6 +7,9 @@ Namespace Xen.Backup.Interface
         WaitingForStart
         InProgress
         Done
+        ' Names XENImporter uses for the same values.
+        Working = InProgress
+        Finished = Done
     End Enum
 
     Public Interface IThreadInstance
