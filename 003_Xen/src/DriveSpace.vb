@@ -5,11 +5,19 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Public Class DriveSpace
 #Region "Win32 Call"
-    Private Declare Auto Function GetDiskFreeSpaceEx Lib "kernel32.dll" ( _
-        ByVal Drive As String, _
-        ByRef FreeBytesAvailableToCaller As ULong, _
-        ByRef TotalNumberOfBytes As ULong, _
-        ByRef TotalNumberOfFreeBytes As ULong) As Integer
+    ' kernel32 is not there under Mono: IO.DriveInfo gives the same figures, 0 on a bad drive.
+    Private Function GetDiskFreeSpaceEx(ByVal Drive As String, ByRef FreeBytesAvailableToCaller As ULong, _
+        ByRef TotalNumberOfBytes As ULong, ByRef TotalNumberOfFreeBytes As ULong) As Integer
+        Try
+            Dim Info As New IO.DriveInfo(Drive)
+            FreeBytesAvailableToCaller = Info.AvailableFreeSpace
+            TotalNumberOfBytes = Info.TotalSize
+            TotalNumberOfFreeBytes = Info.TotalFreeSpace
+            Return 1
+        Catch ex As Exception
+            Return 0
+        End Try
+    End Function
 #End Region
 
     Private mDriveName As String
