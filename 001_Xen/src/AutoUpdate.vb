@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 
 Public Class AutoUpdate
 
-    Public Function f(ByRef CommandLine As String, ByVal auto As Boolean) As Boolean
+    Public Function checkForNewVersion(ByRef CommandLine As String, ByVal auto As Boolean) As Boolean
 
         Const F1 As String = "&" & "*" & "*" & "#" & "@" & "!"
 

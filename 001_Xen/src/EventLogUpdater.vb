@@ -18,6 +18,15 @@ Public Class EventLogUpdater
 
     Private UpdateThread As Thread
 
+    Public Sub New(ByVal EventLogGrid As DevComponents.DotNetBar.Controls.DataGridViewX)
+        _EventLogGrid = EventLogGrid
+        Image_OK = My.Resources.gear_ok
+        Image_Warning = My.Resources.gear_warning
+        Image_Error = My.Resources.gear_error
+        Image_Info = My.Resources.gear_information
+        Image_Debug = My.Resources.gear_find
+    End Sub
+
     Public ReadOnly Property EventLogGrid() As DevComponents.DotNetBar.Controls.DataGridViewX
         Get
             Return _EventLogGrid

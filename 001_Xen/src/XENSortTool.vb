@@ -41,6 +41,16 @@ Module XENSortTool
 
 #End Region
 
+#Region " SM "
+
+    Public Function SortDictionary_SM(ByVal Col As Dictionary(Of XenRef(Of SM), SM)) As List(Of KeyValuePair(Of XenRef(Of SM), SM))
+        Dim SM_List As List(Of KeyValuePair(Of XenRef(Of SM), SM)) = ConvertDictionary(Col)
+        SM_List.Sort(AddressOf CompareValueKeysSM)
+        Return SM_List
+    End Function
+
+#End Region
+
 #Region " Task "
 
     Public Function SortDictionary_Task(ByVal Col As Dictionary(Of XenRef(Of Task), Task)) As List(Of KeyValuePair(Of XenRef(Of Task), Task))
@@ -77,6 +87,10 @@ Module XENSortTool
         ' Devices are compared character by character, not numerically: "eth10" sorts before
         ' "eth2".
         Return String.CompareOrdinal(a.Value.device, b.Value.device)
+    End Function
+
+    Private Function CompareValueKeysSM(ByVal a As KeyValuePair(Of XenRef(Of SM), SM), ByVal b As KeyValuePair(Of XenRef(Of SM), SM)) As Integer
+        Return String.CompareOrdinal(a.Value.name_label, b.Value.name_label)
     End Function
 
     Private Function CompareValueKeysTask(ByVal a As KeyValuePair(Of XenRef(Of Task), Task), ByVal b As KeyValuePair(Of XenRef(Of Task), Task)) As Integer

@@ -62,6 +62,7 @@ Public Class ImageMaker
     Enum eInputFormat
         [Default]
         ZIP
+        Plane = [Default] ' name XENImporter uses
     End Enum
 #End Region
     Dim _SourceFile As String

@@ -8,6 +8,13 @@ Friend Class cLicense
         ProServer = 2
         ProVMs = 3
         DemoVersion = 4
+        ' Names the callers use: the same values, and types that no licence file carries.
+        Pro = ProServer
+        VersionLimited = ProVMs
+        VersionCompleteTrial = DemoVersion
+        Lite = 5
+        VersionFree = 6
+        VersionFreeExpired = 7
     End Enum
 
     Private m_AnzahlVMS As Integer

@@ -226,9 +226,9 @@ Public Class fImportVM
         Dim intJobID As Integer = 0
         ' Only paths starting with a drive letter, as in "X:\...", are rewritten to their UNC
         ' form. If no UNC path is found, the original name is kept.
-        If Not IsLocalPath(_Importer.ImportFileName) Then
+        If Not cTools.IsLocalPath(_Importer.ImportFileName) Then
             If _Importer.ImportFileName.Substring(1, 2) = ":\" Then
-                Dim strFile As String = GetUncFromMappedDrive(_Importer.ImportFileName)
+                Dim strFile As String = cTools.GetUncFromMappedDrive(_Importer.ImportFileName)
                 If strFile <> String.Empty Then
                     _Importer.ImportFileName = strFile
                 End If

@@ -19,6 +19,20 @@ Partial Public Class fSchedule
     ''' </summary>
     Friend m_LastBackupDate As Date
 
+    ''' <summary>Opens the dialog on the plan it edits; the pool list holds the plan's server.</summary>
+    Public Sub New(ByVal Item As SchedulerItem)
+        InitializeComponent()
+        SchedulerItem = Item
+        cboBackupType.Items.Add(New QuickSearchItem("Komplette VM (Snapshot)", XENBackup.eXenBackupType.HotSnapShot))
+        cboBackupType.Items.Add(New QuickSearchItem("Metadaten der VM", XENBackup.eXenBackupType.XenServerSnapShot))
+        cboBackupType.Items.Add(New QuickSearchItem("Pool-Konfiguration", XENBackup.eXenBackupType.XenServerPoolMetadata))
+        cmbCompress.Items.AddRange(New Object() {"1 - Minimal", "2", "3 - Normal", "4", "5", "6", "7", "8", "9 - Maximal"})
+        cmbCompress.SelectedIndex = 0
+        BackupType = Item.BackupType
+        Dim Server As XENServer = MainApp.XenDataTool.GetServerInfo(Item.ServerID)
+        If Server IsNot Nothing Then cboPool.SelectedIndex = cboPool.Items.Add(Server)
+    End Sub
+
     Private Declare Auto Function PathIsUNC Lib "shlwapi.dll" Alias "PathIsUNCA" (ByVal pszPath As String) As Integer
     Private Declare Auto Function PathIsNetworkPath Lib "shlwapi.dll" Alias "PathIsNetworkPathA" (ByVal pszPath As String) As Long
 

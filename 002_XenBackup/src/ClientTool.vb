@@ -371,7 +371,7 @@ Friend Class ClientTool
                                 End If
                             Catch ex As Exception
                             Finally
-                                XmlDoc.WriteEndElement()
+                                If srv Is Nothing = False Then XmlDoc.WriteEndElement()
                             End Try
 
 
@@ -455,9 +455,9 @@ Friend Class ClientTool
                     ' keeps the default type Backup.
                     Select Case SQLReader("JobType")
                         Case 0
-                            JobListItem.JobType = Global.JobListItem.JobListItemType.PlannedBackup
+                            JobListItem.JobType = Global.Xen.Backup.JobListItem.JobListItemType.PlannedBackup
                         Case 1
-                            JobListItem.JobType = Global.JobListItem.JobListItemType.PlannedRestore
+                            JobListItem.JobType = Global.Xen.Backup.JobListItem.JobListItemType.PlannedRestore
                     End Select
 
                     ' A Nothing Instance marks the entry as not running. SendJobListXML writes it

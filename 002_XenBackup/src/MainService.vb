@@ -270,7 +270,7 @@ Public Class MainService
                             ' Removing an entry invalidates the For Each enumerator, so the loop
                             ' must exit right after it. At most one finished thread is cleared per
                             ' pass.
-                            ThreadingTool.TaskThreads.Remove(Thread)
+                            ThreadingTool.TaskThreads.Remove(Thread.Key)
 
                             Exit For
                         End If

@@ -209,7 +209,7 @@ Public Class MainServiceEmulator
                             ' Removing the entry invalidates the For Each enumerator, so the loop
                             ' exits right after it. At most one finished thread is cleared per
                             ' pass.
-                            ThreadingTool.TaskThreads.Remove(Thread)
+                            ThreadingTool.TaskThreads.Remove(Thread.Key)
 
                             Exit For
                         End If

@@ -24,6 +24,10 @@ Module Logging
         ''' column.
         ''' </summary>
         enLogState_Debug = 4
+        ''' <summary>
+        ''' Logged as Debug.
+        ''' </summary>
+        enLogState_Trace = enLogState_Debug
     End Enum
 
     ''' <summary>
@@ -235,6 +239,13 @@ Module Logging
 
         Return fRet
 
+    End Function
+
+    ''' <summary>
+    ''' Logs a XenAPI task with its error_info lines, ErrorCode 888.
+    ''' </summary>
+    Public Function LogTaskEvent(ByVal State As enLogState, ByVal Task As XenAPI.Task) As Boolean
+        Return LogEvent(State, "Task", 888, Task.name_label, "Task Description: " & Task.name_label & vbNewLine & Join(Task.error_info, vbNewLine))
     End Function
 
     ''' <summary>

@@ -67,7 +67,7 @@ Public Class XenBackupServerWorker
             While (True)
 
                 Dim bytes As Byte() = New [Byte](1024) {}
-                Dim length As [Integer] = 0
+                Dim length As Integer = 0
                 Dim data As [String] = String.Empty
 
                 Stream.ReadTimeout = 10000

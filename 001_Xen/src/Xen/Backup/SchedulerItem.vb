@@ -171,6 +171,15 @@ Public Class SchedulerItem
     SchedulerDaily = 1
     SchedulerWeekly = 2
     SchedulerMonthly = 3
+    ' Names the callers use for the same values.
+    Once = SchedulerOnce
+    Daily = SchedulerDaily
+    Weekly = SchedulerWeekly
+    Monthly = SchedulerMonthly
+    Einmalig = SchedulerOnce
+    Täglich = SchedulerDaily
+    Wöchentlich = SchedulerWeekly
+    Monatlich = SchedulerMonthly
   End Enum
 
   Private m_SchedulerType As eSchedulerType
@@ -610,7 +619,7 @@ Public Class SchedulerItem
       cmd.Parameters.Add("VirtualMachineID", DbType.Int32).Value = m_VirtualMachineID
       cmd.Parameters.Add("ServerID", DbType.Int32).Value = m_ServerID
       ' Every save resets the last status to NONE.
-      cmd.Parameters.Add("laststatus", DbType.Int32).Value = ResultEnum.NONE
+      cmd.Parameters.Add("laststatus", DbType.Int32).Value = DataTool.eLastTaskStatus.Unknown
 
 
       If (m_TaskID = 0) Then

@@ -43,7 +43,7 @@ Namespace Xen.Restore
 			End Get
 		End Property
 
-		Public Sub SetStartDate(Value As DateTime)
+		Public Sub SetStartDate(Value As DateTime) Implements Backup.Interface.IThreadInstance.SetStartDate
 			_ImportStart = Value
 		End Sub
 
@@ -53,25 +53,25 @@ Namespace Xen.Restore
 			End Get
 		End Property
 
-		Public ReadOnly Property BytesDone() As Long Implements Backup.Interface.IThreadInstance.BytesDone
+		Public ReadOnly Property BytesDone() As Long
 			Get
 				Return _BytesDone
 			End Get
 		End Property
 
-		Public ReadOnly Property TotalBytes() As Long Implements Backup.Interface.IThreadInstance.TotalBytes
+		Public ReadOnly Property TotalBytes() As Long
 			Get
 				Return _TotalBytes
 			End Get
 		End Property
 
-		Public ReadOnly Property VM_Name() As String Implements Backup.Interface.IThreadInstance.VM_Name
+		Public ReadOnly Property VM_Name() As String
 			Get
 				Return VM_NewName
 			End Get
 		End Property
 
-		Public ReadOnly Property VM_UUID() As String Implements Backup.Interface.IThreadInstance.VM_UUID
+		Public ReadOnly Property VM_UUID() As String
 			Get
 				Return _VM_NewUUID
 			End Get
@@ -104,7 +104,7 @@ Namespace Xen.Restore
 			End Set
 		End Property
 
-		Public Property TaskID() As Integer
+		Public Property TaskID() As Integer Implements Backup.Interface.IThreadInstance.TaskID
 			Get
 				Return _TaskID
 			End Get
@@ -135,7 +135,7 @@ Namespace Xen.Restore
 		End Property
 
 		Private _CurrentXENTaskID As String = String.Empty
-		Public ReadOnly Property XenTaskRef() As String
+		Public ReadOnly Property CurrentXenTaskID() As String Implements Backup.Interface.IThreadInstance.XenTaskRef
 			Get
 				Return _CurrentXENTaskID
 			End Get
@@ -338,7 +338,7 @@ Namespace Xen.Restore
 		Private Sub DlgUpdateProgressHTTPAction(ByVal progess As Double)
 		End Sub
 
-		Public Function StartImport_Thread() As Boolean Implements Backup.Interface.IThreadInstance.StartProcessing
+		Public Function StartImport_Thread() As Boolean
 			IsAlive = True
 			_Status = Backup.Interface.ThreadInstanceStatus.Working
 			Dim ErrorCode As Integer = 0
