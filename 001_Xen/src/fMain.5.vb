@@ -44,7 +44,7 @@ Partial Public Class fMain
         Const STR_CLOSE_TEXT_2 As String = "&Abbrechen"
         Dim Dlg As New fRegistrieren()
         ' The "&" makes "A" the Alt-key shortcut of the button.
-        Dlg.btnClose.Text = STR_CLOSE_TEXT_2
+        Dlg.btnCancel.Text = STR_CLOSE_TEXT_2
         Dlg.ShowDialog()
 
         Dlg.Close()
