@@ -1661,6 +1661,7 @@ Public Class XENBrowserControl
 
         Try
             Dim Server As XENBrowser.XenServerNode = TryCast(Me.AdvTree1.SelectedNode, XENBrowser.XenServerNode)
+            If TypeOf Me.AdvTree1.SelectedNode Is XENBrowser.XenPoolNode Then Server = CType(Me.AdvTree1.SelectedNode, XENBrowser.XenPoolNode).ServerNode
 
             If SSHTool.DownloadStateDB(Server.Server) Then
             End If
@@ -1696,6 +1697,7 @@ Public Class XENBrowserControl
 
         Try
             Dim Server As XENBrowser.XenServerNode = TryCast(Me.AdvTree1.SelectedNode, XENBrowser.XenServerNode)
+            If TypeOf Me.AdvTree1.SelectedNode Is XENBrowser.XenPoolNode Then Server = CType(Me.AdvTree1.SelectedNode, XENBrowser.XenPoolNode).ServerNode
 
             If MessageBox.Show("Warnung:" & vbNewLine &
                            "Die komplette Datenbank des XenServers bzw. des Pools wird wiederhergestellt." & vbNewLine &
@@ -1749,6 +1751,7 @@ Public Class XENBrowserControl
 
         Try
             Dim Server As XENBrowser.XenServerNode = TryCast(Me.AdvTree1.SelectedNode, XENBrowser.XenServerNode)
+            If TypeOf Me.AdvTree1.SelectedNode Is XENBrowser.XenPoolNode Then Server = CType(Me.AdvTree1.SelectedNode, XENBrowser.XenPoolNode).ServerNode
 
             If MessageBox.Show("Warnung:" & vbNewLine &
                            "Die komplette Datenbank des XenServers bzw. des Pools wird überschrieben." & vbNewLine &

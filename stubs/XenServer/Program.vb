@@ -1,7 +1,7 @@
 ' Stand-in for a XenServer pool: a console program that answers on 127.0.0.1:<port> like the pool
 ' master, XML-RPC on POST / and the HTTP transfers /export, /export_metadata, /pool/xmldbdump,
 ' /import and /import_metadata (an XVA is a plain tar: ova.xml, then each disk in 1 MiB chunks).
-' Usage: XenServerStandIn <port> [database file (default xenserver-db.xml beside it)] [password of root (default xenroot)]
+' Usage: XenServerStandIn <port> [database file (default xenserver-db.xml beside it)] [password (default xenroot)] [user (default root)]
 
 Module Program
     Const MiB As Integer = 1048576
@@ -10,6 +10,7 @@ Module Program
         Port = CInt(args(0))
         DbFile = If(args.Length > 1, args(1), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "xenserver-db.xml"))
         If args.Length > 2 Then Password = args(2)
+        If args.Length > 3 Then User = args(3)
         Load()
         Dim l As New TcpListener(IPAddress.Loopback, Port)
         l.Start()
