@@ -160,7 +160,7 @@ Namespace XENBrowser
                 ' Valid Parent found
 
                 ' IF the current parent does not match the desired one
-                If ParentCur.Equals(ParentVM) = False Then
+                If Me.Parent.Equals(ParentVM) = False Then
                     ' Remove from old place
                     Dim WasSelected As Boolean = Me.IsSelected
                     Me.Parent.Nodes.Remove(Me)
