@@ -347,6 +347,9 @@ Public Module Pool
                 Del("SR", r)
                 Return Nothing
             Case "vdi.destroy"
+                For Each x In Refs("VBD", "VDI", r) ' xapi drops the VBDs of a destroyed VDI
+                    Del("VBD", x)
+                Next
                 DelVdi(r, True)
                 Return Nothing
             Case "vm.destroy"
