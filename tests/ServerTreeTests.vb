@@ -1,0 +1,153 @@
+' The server tree of the GUI (XENBrowserControl, XenServerNode, XenVMNode) and what its menus and property
+' forms run, against the stand-in XenServer: login, hosts and VMs, power control, disk move, host properties.
+Public Class ServerTreeTests
+    Implements IDisposable
+
+    Private ReadOnly Server As New StandInServer
+    Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "xbtree-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly Data As DataTool
+    Private ReadOnly Browser As New XENBrowserControl
+    Private ReadOnly Session As XenAPI.Session
+
+    Public Sub New()
+        Directory.CreateDirectory(Folder)
+        Data = New DataTool(String.Format("Data Source={0};Version=3;", Path.Combine(Folder, "database.db3")))
+        Data.CheckUpdate()
+        Data.SaveServers(New List(Of XENServer) From {New XENServer With {.DisplayName = "", .ServerName = "127.0.0.1", .ServerPort = Server.Port,
+                                                                          .ServerUserName = StandInServer.User, .ServerPassword = StandInServer.Password, .PoolServers = ""}})
+        GetType(fMain).Assembly.GetType("MainApp").GetField("XenDataTool", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, Data)
+        Browser.LoadRoot(Nothing)
+        Session = New XenAPI.Session("127.0.0.1", Server.Port)
+        Session.login_with_password(StandInServer.User, StandInServer.Password)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Session.logout()
+        Browser.Dispose()
+        Data.Dispose()
+        SQLiteConnection.ClearAllPools()
+        Directory.Delete(Folder, True)
+        Server.Dispose()
+    End Sub
+
+    ' Calls a private member of the object as its own events and menus do.
+    Private Shared Function Run(Target As Object, Name As String, ParamArray Args() As Object) As Object
+        Return Target.GetType().GetMethod(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Target, Args)
+    End Function
+
+    Private ReadOnly Property Tree As DevComponents.AdvTree.AdvTree
+        Get
+            Return Browser.GetType().GetProperty("AdvTree1", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Browser)
+        End Get
+    End Property
+
+    ' Logs the saved server in and loads its tree as expanding its node does; returns the pool node.
+    Private Function Connect() As XENBrowser.XenPoolNode
+        Dim Node As XENBrowser.XenServerNode = CType(Tree.Nodes(0).Nodes(0), XENBrowser.XenServerNode)
+        Assert.True(Node.Login(False))
+        Run(Browser, "GetHosts", Node, False)
+        Return Node.PoolNode
+    End Function
+
+    Private Function VMRef(Name As String) As String
+        Return (From v In XenAPI.VM.get_all_records(Session) Where v.Value.name_label = Name Select v.Key.opaque_ref).Single()
+    End Function
+
+    Private Function VDIs() As IEnumerable(Of String)
+        Return XenAPI.SR.get_all_records(Session).Values.SelectMany(Function(s) s.VDIs).Select(Function(v) v.opaque_ref)
+    End Function
+
+    Private Shared Function Child(Parent As DevComponents.AdvTree.Node, Text As String) As DevComponents.AdvTree.Node
+        Return Parent.Nodes.Cast(Of DevComponents.AdvTree.Node).Single(Function(n) n.Text = Text)
+    End Function
+
+    Private Function WaitFor(Ref As String, State As XenAPI.vm_power_state) As Boolean
+        For i As Integer = 1 To 50
+            If XenAPI.VM.get_power_state(Session, Ref) = State Then Return True
+            Threading.Thread.Sleep(100)
+        Next
+        Return False
+    End Function
+
+    <Fact>
+    Public Sub ExpandingTheServerBuildsPoolHostsAndVMsAndStoresThePool()
+        Dim Pool As XENBrowser.XenPoolNode = Connect()
+        Assert.Equal("Testpool", Pool.Text)
+        Assert.Same(Pool, Tree.Nodes(0).Nodes.Cast(Of DevComponents.AdvTree.Node).Single(Function(n) n.Visible))
+        Assert.Equal({"test01", "xen1", "xen2"}, Pool.Nodes.Cast(Of DevComponents.AdvTree.Node).Where(Function(n) n.Visible).Select(Function(n) n.Text).OrderBy(Function(t) t))
+        Assert.IsType(Of XENBrowser.XenVMNode)(Child(Child(Pool, "xen1"), "web01"))
+        Assert.IsType(Of XENBrowser.XenVMNode)(Child(Child(Pool, "xen2"), "db01"))
+        Assert.Equal("Testpool", CStr(Data.GetDataRow("SELECT * FROM Servers")("DisplayName")))
+        Assert.Equal(2, CInt(New SQLiteCommand("SELECT COUNT(*) FROM KnownXenServers", Data.Connection).ExecuteScalar()))
+    End Sub
+
+    <Fact>
+    Public Sub LoginWithAWrongPasswordFails()
+        Dim Node As New XENBrowser.XenServerNode(New XENServer("127.0.0.1", Server.Port, StandInServer.User, "falsch"))
+        Assert.False(Node.Login(False))
+        Assert.False(Node.LoggedIn)
+    End Sub
+
+    <Fact>
+    Public Sub PowerMenuStartsAndForcesOffAVMAndItsNodeFollowsToItsHostAndBack()
+        Dim Pool As XENBrowser.XenPoolNode = Connect()
+        Dim Node As XENBrowser.XenVMNode = CType(Child(Pool, "test01"), XENBrowser.XenVMNode), Ref As String = VMRef("test01")
+        Tree.SelectedNode = Node
+        Run(Browser, "SwitchPowerState", New DevComponents.DotNetBar.ButtonItem("PS.Run", "Starten") With {.Tag = XenAPI.vm_power_state.Running}, EventArgs.Empty)
+        Assert.True(WaitFor(Ref, XenAPI.vm_power_state.Running))
+        Node.Machine.MachineInfo = XenAPI.VM.get_record(Session, Ref)
+        Node.CheckPosition(Browser)
+        Assert.Same(Child(Pool, "xen1"), Node.Parent)
+
+        Run(Browser, "SwitchPowerState", New DevComponents.DotNetBar.ButtonItem("PS.PowerOff", "Ausschalten") With {.Tag = XenAPI.vm_power_state.Halted}, EventArgs.Empty)
+        Assert.True(WaitFor(Ref, XenAPI.vm_power_state.Halted))
+        Node.Machine.MachineInfo = XenAPI.VM.get_record(Session, Ref)
+        Node.CheckPosition(Browser)
+        Assert.Same(Pool, Node.Parent)
+    End Sub
+
+    <Fact>
+    Public Sub MoveVDIPutsTheDiskOfAHaltedVMOnTheTargetStorage()
+        Dim Pool As XENBrowser.XenPoolNode = Connect()
+        Dim Ref As String = VMRef("test01"), Vbd As XenAPI.VBD = XenAPI.VBD.get_record(Session, XenAPI.VM.get_VBDs(Session, Ref)(0))
+        Dim Target = XenAPI.SR.get_all_records(Session).Single(Function(s) s.Value.name_label = "NFS storage")
+        Dim Move As New XENMoveVDI(Session) With {.VM = New XenAPI.XenRef(Of XenAPI.VM)(Ref), .VDIRef = Vbd.VDI, .TargetSR = Target}
+        Assert.True(Move.Move())
+        Dim Disk As XenAPI.VDI = XenAPI.VDI.get_record(Session, XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, Ref).Single()))
+        Assert.Equal(Target.Key.opaque_ref, Disk.SR.opaque_ref)
+        Assert.EndsWith("by Evrolor XenBackup", Disk.name_description)
+        Assert.DoesNotContain(Vbd.VDI.opaque_ref, VDIs())
+    End Sub
+
+    <Fact>
+    Public Sub MoveVDIRefusesARunningVM()
+        Dim Ref As String = VMRef("web01"), Vdi = XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, Ref)(0))
+        Dim Move As New XENMoveVDI(Session) With {.VM = New XenAPI.XenRef(Of XenAPI.VM)(Ref), .VDIRef = Vdi,
+                                                  .TargetSR = XenAPI.SR.get_all_records(Session).Single(Function(s) s.Value.name_label = "NFS storage")}
+        Assert.False(Move.Move())
+        Assert.Contains(Vdi.opaque_ref, VDIs())
+    End Sub
+
+    <Fact>
+    Public Sub HostPropertiesSaveTheNameAndDescription()
+        Dim Host As XENBrowser.XenServerNode = CType(Child(Connect(), "xen2"), XENBrowser.XenServerNode)
+        Using f As New fServerProperties(Host)
+            Assert.True(f.LoadProperties())
+            f.Controls.Find("tDescription", True).Single().Text = "Zweiter Host"
+            Assert.True(CBool(Run(f, "SaveChanges")))
+        End Using
+        Assert.Equal("Zweiter Host", XenAPI.Host.get_record(Session, Host.Host.opaque_ref).name_description)
+    End Sub
+
+    <Fact>
+    Public Sub DeletingAVMWaitsForItsDestroyTaskThroughTheTaskListener()
+        Connect()
+        Dim Ref As String = VMRef("test01"), Vdi = XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, Ref)(0))
+        Dim Task As New XenTaskListener(1, "VM löschen", "", XenAPI.VM.async_destroy(Session, Ref), False)
+        Task.Start()
+        Task.WaitUntilDone(20000)
+        Assert.Equal(XenAPI.task_status_type.success, Task.TaskStatus)
+        Assert.DoesNotContain(Ref, XenAPI.VM.get_all_records(Session).Keys.Select(Function(v) v.opaque_ref))
+        Assert.Contains(Vdi.opaque_ref, VDIs())
+    End Sub
+End Class
