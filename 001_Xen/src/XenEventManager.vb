@@ -137,7 +137,6 @@ Public Class XenEventManager
                         ' Both cases clear Session, so the cleanup after the loop skips unregister
                         ' and logout.
                         Case "SESSION_INVALID"
-                            Session.logout()
                             Session = Nothing
                             Exit While
                         Case Else
