@@ -343,6 +343,7 @@ Public Class SchedulerItem
         End If
         f.txtSubFolderName.Text = m_FileSavePathSub
         f.TxtDisplayname.Text = m_VirtuellMachineName
+        f.DateTimeInput1.Value = Today
         f.chkCurrentSubFolder.Checked = True
         f.txtCurrentSubFolder.Text = KeepSubFolderName
 
