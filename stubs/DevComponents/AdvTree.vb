@@ -414,7 +414,7 @@ Namespace DevComponents.AdvTree
             If Not DragDropEnabled OrElse Not n.DragDropEnabled Then Return
             Dim a As New AdvTreeNodeCancelEventArgs With {.Node = n}
             RaiseEvent BeforeNodeDragStart(Me, a)
-            If Not a.Cancel Then Tv.DoDragDrop(n, DragDropEffects.Copy Or DragDropEffects.Move)
+            If Not a.Cancel Then Tv.DoDragDrop(n, DragDropEffects.Copy Or DragDropEffects.Move Or DragDropEffects.Link)
         End Sub
 
         Private Sub Tv_DragOver(ByVal sender As Object, ByVal e As DragEventArgs) Handles Tv.DragOver
