@@ -1253,8 +1253,9 @@ Public Class XENBackup
         VMBackupMeta = 10
         PoolBackupMeta = 50
         ' Names the callers use for the same values.
-        Undefined = Unknown
         BackupType_Unkown = Unknown
+        ' The quick backup (fManualBackup) stores its type as the plan's: a full VM backup.
+        Undefined = VMBackupComplete
         backup = VMBackupComplete
         BACKUPTYPE_XVA = VMBackupComplete
         HotSnapShot = VMBackupComplete
