@@ -306,6 +306,7 @@ Public Class SchedulerItem
         ' The date input gets only the day. The time of day goes through DateTimeInput2 and is
         ' merged back after OK.
         f.DateTimeInput1.Value = DateValue(CStr(m_StartDate))
+        f.TaskNextBackupDate.ValueObject = If(m_NextBackupDate > New Date(0), m_NextBackupDate, Nothing)
         f.ScheduleType = m_SchedulerType
         f.iVersionCount.Value = m_VersionCount
         ' A version count of 0 leaves the limit unchecked.
