@@ -89,7 +89,7 @@ Public Class FinishedAuftraegeUpdater
                 ' above it push it down to index Count, where it is removed afterwards. For
                 ' example, 3 jobs give copies at rows 0–2 and the blank row moves to row 3.
                 Dim NewRowIndex As Integer = _FinishedJobsGrid.Rows.Add()
-                _FinishedJobsGrid.Rows.InsertCopies(NewRowIndex, 0, ThrowOutData.Rows.Count)
+                _FinishedJobsGrid.Rows.Insert(0, ThrowOutData.Rows.Count) ' blank rows like the blank row: Mono's InsertCopies puts the row itself into the first cell
 
                 For CopyCounter As Integer = 0 To ThrowOutData.Rows.Count - 1
                     UpdateGridRow(ThrowOutData.Rows(CopyCounter), _FinishedJobsGrid.Rows(CopyCounter))
@@ -178,7 +178,7 @@ Public Class FinishedAuftraegeUpdater
 
         'Statusinformationen
         GridRow.Cells("Status").Value = MainApp.XenDataTool.TranslateJobState(CType(CInt(DataRow.Item("JobStatus")), DataTool.eJobStatus))
-        Select Case DirectCast(DataRow.Item("JobStatus"), DataTool.eJobStatus)
+        Select Case CType(CInt(DataRow.Item("JobStatus")), DataTool.eJobStatus)
             Case DataTool.eJobStatus.Failed, DataTool.eJobStatus.Canceled
                 GridRow.Cells("Status").Style.ForeColor = Color.LightPink
                 GridRow.Cells("Status").Style.BackColor = Color.Maroon
