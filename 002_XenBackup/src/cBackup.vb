@@ -782,12 +782,12 @@ Public Class cBackup
             ' This runs even when the handling above threw. It writes the final status again, this
             ' time with an empty file path, so the job row always ends as aborted, finished or
             ' failed.
-            If e.Cancel Then
-                XenDataTool.SetJobStatus(e.Backup.JobID, Xen.Backup.DataTool.eJobStatus.aborted, String.Empty, e.Backup.GetDisplayName)
-            ElseIf e.Error = 0 Then
-                XenDataTool.SetJobStatus(e.Backup.JobID, Xen.Backup.DataTool.eJobStatus.finished, String.Empty, e.Backup.GetDisplayName)
-            Else
+            If Not e.Error = 0 Then
                 XenDataTool.SetJobStatus(e.Backup.JobID, Xen.Backup.DataTool.eJobStatus.failed, String.Empty, e.Backup.GetDisplayName)
+            ElseIf e.Cancel Then
+                XenDataTool.SetJobStatus(e.Backup.JobID, Xen.Backup.DataTool.eJobStatus.aborted, String.Empty, e.Backup.GetDisplayName)
+            Else
+                XenDataTool.SetJobStatus(e.Backup.JobID, Xen.Backup.DataTool.eJobStatus.finished, String.Empty, e.Backup.GetDisplayName)
             End If
 
             ' Den laufenden Job löschen
