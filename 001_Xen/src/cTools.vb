@@ -3,8 +3,9 @@ Imports System.Runtime.InteropServices
 
 Friend Class cTools
     'Zum ermitteln ob ein Laufwerk ein lokales oder Netzwerklaufwerk ist
-    <DllImport("shlwapi.dll", EntryPoint:="PathIsNetworkPath")> _
+    ' shlwapi.dll is not there under Mono, where a network path can only be a UNC path.
     Private Shared Function PathIsNetworkPath(ByVal Path As String) As Boolean
+        Return Path.StartsWith("\\")
     End Function
 
     <DllImport("mpr.dll", CharSet:=CharSet.Auto)> _
