@@ -26,15 +26,12 @@ Public Class fServiceCommand
     End Sub
 
     Private commandlist As New ArrayList
-    Private commandindex As Integer = 0
+    Private commandindex As Integer = -1
 
     Private Sub txtCommand_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtCommand.KeyDown
-
-    End Sub
-
-    Private Sub txtCommand_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCommand.KeyPress
-        Select Case e.KeyChar
-            Case "&"
+        ' Up and Down recall the history, kept newest first at index 0; -1 is the empty line.
+        Select Case e.KeyCode
+            Case Keys.Up
                 Try
                     If commandindex < 10 Then
                         commandindex += 1
@@ -49,9 +46,9 @@ Public Class fServiceCommand
                 Catch ex As Exception
                     ' Stepping past the end of the list throws, which resets recall to the newest
                     ' entry.
-                    commandindex = 0
+                    commandindex = -1
                 End Try
-            Case "("
+            Case Keys.Down
                 Try
                     If commandindex > 0 Then
                         commandindex -= 1
@@ -65,8 +62,11 @@ Public Class fServiceCommand
                 Catch ex As Exception
                     commandindex = 0
                 End Try
-            ' The "&" and "(" characters share their codes with Keys.Up and Keys.Down; the history
-            ' is kept newest first at index 0.
+        End Select
+    End Sub
+
+    Private Sub txtCommand_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCommand.KeyPress
+        Select Case e.KeyChar
             Case Microsoft.VisualBasic.ChrW(Keys.Enter)
                 If Not ServiceControl Is Nothing Then
                     If (Not CType(Me.txtCommand.Text, String) = String.Empty) Then
@@ -98,7 +98,7 @@ Public Class fServiceCommand
                         For i As Integer = commandlist.Count - 1 To 10 Step -1
                             commandlist.RemoveAt(i)
                         Next
-                        commandindex = 0
+                        commandindex = -1
                     End If
                 End If
 
