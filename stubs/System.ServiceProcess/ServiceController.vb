@@ -44,7 +44,7 @@ Namespace System.ServiceProcess
 
         Public Sub Start()
             If Pid() <> 0 Then Throw New InvalidOperationException("An instance of the service is already running.")
-            Dim exe As String = If(Environment.GetEnvironmentVariable("XENBACKUP_SERVICE_EXE"), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "XenBackup.exe"))
+            Dim exe As String = If(Environment.GetEnvironmentVariable("XENBACKUP_SERVICE_EXE"), Path.Combine(Path.GetDirectoryName(GetType(ServiceController).Assembly.Location), "XenBackup.exe"))
             Diagnostics.Process.Start("mono-service", String.Format("-l:""{0}"" -d:""{1}"" -m:XenBackup ""{2}""", LockFile, Path.GetDirectoryName(exe), exe)).WaitForExit()
         End Sub
 
