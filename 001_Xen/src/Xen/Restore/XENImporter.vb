@@ -466,9 +466,10 @@ Namespace Xen.Restore
 					Dim bytesSent As Long = 0
 					Dim CurrentTask As XenAPI.Task = XenAPI.Task.get_record(Server.Session, ImportTaskRef.opaque_ref)
 					_TotalBytes = m_FullSize
-					' The upload starts only once the server reports the task as pending. The task
-					' is polled every 500 ms until then.
-					While CurrentTask.status <> task_status_type.pending
+					' The upload starts only once the server reports the task's state. The task is
+					' polled every 500 ms until then; a task the server already failed ends the
+					' upload in the loop below.
+					While CurrentTask.status = task_status_type.unknown
 						CurrentTask = XenAPI.Task.get_record(Server.Session, ImportTaskRef.opaque_ref)
 						System.Threading.Thread.Sleep(500)
 					End While
