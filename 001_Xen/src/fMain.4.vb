@@ -367,7 +367,8 @@ Partial Public Class fMain
             Next
             ' The Jobs table must have the columns JobStatus, StartDatum and EndDatum. Otherwise
             ' the lookup throws and the handler ends without a message.
-            Cmd_LetzteTasks.Parameters("JobStatus").Value = DataTool.eJobStatus.Running
+            ' Planned, the status the service's cRestore picks up.
+            Cmd_LetzteTasks.Parameters("JobStatus").Value = DataTool.eJobStatus.Waiting
 
             ' The start time is set to one minute before now, and the end time is cleared.
             Cmd_LetzteTasks.Parameters("StartDatum").Value = CDate(Now()).AddMinutes(-1)

@@ -32,6 +32,7 @@ Namespace Xen.Restore
             Me.ImportFile = DR.Item("FileName")
             Me.VMID = DR.Item("MachineID")
             Me.VMName = DR.Item("MachineName")
+            Me.ServerName = DR.Item("ServerName").ToString
             Me.VMUUID = DR.Item("UUID")
             Me.TaskID = DR.Item("TaskID")
             Me.ServerID = DR.Item("ServerID")
