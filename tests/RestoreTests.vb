@@ -13,15 +13,20 @@ Public Class RestoreTests
         Data = New DataTool(String.Format("Data Source={0};Version=3;", Path.Combine(Folder, "database.db3")))
         Assert.True(Data.CheckUpdate())
         ' The service's and the program's shared database (both Friend modules).
-        GetType(cRestore).Assembly.GetType("Xen.Backup.MainServiceDebug").GetField("XenDataTool").SetValue(Nothing, Data)
-        GetType(fMain).Assembly.GetType("MainApp").GetField("XenDataTool", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).SetValue(Nothing, Data)
+        SetDataTool(Data)
         XENBackupSettings.LoggingError = True
         XENBackupSettings.LoggingInfo = True
         Assert.True(Data.SaveServers(New List(Of XENServer) From {New XENServer("127.0.0.1", Server.Port, StandInServer.User, StandInServer.Password) With {.DisplayName = "Pool"}}))
         ServerID = Data.LoadServers()(0).ID
     End Sub
 
+    Private Shared Sub SetDataTool(Value As DataTool)
+        GetType(cRestore).Assembly.GetType("Xen.Backup.MainServiceDebug").GetField("XenDataTool").SetValue(Nothing, Value)
+        GetType(fMain).Assembly.GetType("MainApp").GetField("XenDataTool", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, Value)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        SetDataTool(Nothing)
         Data.Dispose()
         SQLiteConnection.ClearAllPools()
         Directory.Delete(Folder, True)
