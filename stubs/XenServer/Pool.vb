@@ -43,8 +43,8 @@ Public Module Pool
                 Table(t.GetAttribute("name"))(r.GetAttribute("ref")) = d
             Next
         Next
-        For Each h In Table("host").Values
-            h("address") = "127.0.0.1:" & Port
+        For Each h In Table("host")
+            h.Value("address") = If(h.Key = Master(), "127.0.0.1:", "127.0.0.2:") & Port
         Next
     End Sub
 

@@ -14,7 +14,15 @@ Module Program
         Load()
         Dim l As New TcpListener(IPAddress.Loopback, Port)
         l.Start()
-        Console.WriteLine("XenServer stand-in on http://127.0.0.1:" & Port & ", user " & User & ", database " & DbFile)
+        ' The pool's other host (a slave) on 127.0.0.2: its login answers HOST_IS_SLAVE with the master's address.
+        Dim l2 As New TcpListener(IPAddress.Parse("127.0.0.2"), Port)
+        l2.Start()
+        Call New Thread(Sub()
+                            Do
+                                Call New Thread(AddressOf Serve) With {.IsBackground = True}.Start(l2.AcceptTcpClient())
+                            Loop
+                        End Sub) With {.IsBackground = True}.Start()
+        Console.WriteLine("XenServer stand-in on http://127.0.0.1:" & Port & " (slave 127.0.0.2), user " & User & ", database " & DbFile)
         Do
             Dim th As New Thread(AddressOf Serve) With {.IsBackground = True}
             th.Start(l.AcceptTcpClient())
@@ -62,7 +70,7 @@ Module Program
                 Next
                 If h.ContainsKey("Expect") Then s.Write(Encoding.ASCII.GetBytes("HTTP/1.1 100 Continue" & vbCrLf & vbCrLf), 0, 25)
                 If req(0) = "POST" Then
-                    Reply(s, "200 OK", Encoding.UTF8.GetBytes(Rpc(Encoding.UTF8.GetString(ReadN(s, len)))), "Content-Type: text/xml" & vbCrLf)
+                    Reply(s, "200 OK", Encoding.UTF8.GetBytes(Rpc(Encoding.UTF8.GetString(ReadN(s, len)), Not CType(c.Client.LocalEndPoint, IPEndPoint).Address.Equals(IPAddress.Loopback))), "Content-Type: text/xml" & vbCrLf)
                     Return
                 End If
                 If Not Authorized(q, h) Then
@@ -94,10 +102,11 @@ Module Program
         End Using
     End Sub
 
-    Function Rpc(body As String) As String
+    Function Rpc(body As String, Optional slave As Boolean = False) As String
         Dim m As String = Nothing, v As XmlRpcStruct
         Try
             Dim a As Object() = XmlRpcSerializer.DeserializeRequest(body, m)
+            If slave AndAlso m = "session.login_with_password" Then Throw New XenError("HOST_IS_SLAVE", "127.0.0.1")
             v = New XmlRpcStruct From {{"Status", "Success"}, {"Value", Handle(m, a)}}
         Catch e As Exception
             v = New XmlRpcStruct From {{"Status", "Failure"}, {"ErrorDescription", Fault(e, m)}}
