@@ -663,9 +663,9 @@ Public Class XENBrowserControl
     Public Sub SwitchPowerState_PopupOpen(sender As ButtonItem, e As DevComponents.DotNetBar.PopupOpenEventArgs)
         Dim VMNode As XENBrowser.XenVMNode = TryCast(Me.AdvTree1.SelectedNode, XENBrowser.XenVMNode)
         If Not VMNode Is Nothing Then
-            ' SubItems(0) is the start entry. Its submenu is rebuilt on every open, so after the
-            ' first open the start entry always has children. Its own click is then ignored by
-            ' SwitchPowerState, and starting goes through SwitchPowerStateOn.
+            ' SubItems(0) is the start entry. Its submenu is rebuilt on every open; a halted VM
+            ' starts through SwitchPowerStateOn, a paused or suspended one through the entry itself
+            ' (SwitchPowerState: unpause or resume), which then has no submenu.
             sender.SubItems(0).SubItems.Clear()
 
             Dim btn As ButtonItem
@@ -702,6 +702,8 @@ Public Class XENBrowserControl
                     sender.SubItems(1).Enabled = False
                     sender.SubItems(2).Enabled = False
                 Case XenAPI.vm_power_state.Paused
+                    sender.SubItems(0).SubItems.Clear()
+                    sender.SubItems(0).Text = "Starten"
                     sender.SubItems(0).Enabled = True
                     sender.SubItems(1).Enabled = False
                     sender.SubItems(2).Enabled = False
@@ -710,6 +712,8 @@ Public Class XENBrowserControl
                     sender.SubItems(1).Enabled = True
                     sender.SubItems(2).Enabled = True
                 Case XenAPI.vm_power_state.Suspended
+                    sender.SubItems(0).SubItems.Clear()
+                    sender.SubItems(0).Text = "Starten"
                     sender.SubItems(0).Enabled = True
                     sender.SubItems(1).Enabled = False
                     sender.SubItems(2).Enabled = False
@@ -769,8 +773,8 @@ Public Class XENBrowserControl
                             VMTaskRef = XenAPI.VM.async_start_on(VMNode.ServerNode.Session, VMRef, OpaqueHost, False, False)
                         End If
                     Else
-                        ' Only halted VMs are started here. Paused or suspended VMs reach this
-                        ' handler through "Automatisch" and get this message.
+                        ' Only halted VMs are started here; one that changed its state since the
+                        ' menu opened gets this message.
                         MsgBox("Diese VM kann nicht gestartet werden da Sie nicht mehr den Status 'heruntergefahren' hat.", MsgBoxStyle.Critical)
                         Return
                     End If
