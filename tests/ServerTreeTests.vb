@@ -77,6 +77,7 @@ Public Class ServerTreeTests
         Assert.Equal({"test01", "xen1", "xen2"}, Pool.Nodes.Cast(Of DevComponents.AdvTree.Node).Where(Function(n) n.Visible).Select(Function(n) n.Text).OrderBy(Function(t) t))
         Assert.IsType(Of XENBrowser.XenVMNode)(Child(Child(Pool, "xen1"), "web01"))
         Assert.IsType(Of XENBrowser.XenVMNode)(Child(Child(Pool, "xen2"), "db01"))
+        Assert.Equal({"10.0.0.21"}, CType(Child(Child(Pool, "xen1"), "web01"), XENBrowser.XenVMNode).IPList) ' "Remote Desktop Verbindung" passes /v:10.0.0.21
         Assert.Equal("Testpool", CStr(Data.GetDataRow("SELECT * FROM Servers")("DisplayName")))
         Assert.Equal(2, CInt(New SQLiteCommand("SELECT COUNT(*) FROM KnownXenServers", Data.Connection).ExecuteScalar()))
     End Sub
@@ -104,6 +105,40 @@ Public Class ServerTreeTests
         Node.Machine.MachineInfo = XenAPI.VM.get_record(Session, Ref)
         Node.CheckPosition(Browser)
         Assert.Same(Pool, Node.Parent)
+    End Sub
+
+    <Fact>
+    Public Sub LoginToASlaveHostLogsInToTheMasterItNames()
+        Dim Slave As New XENServer("127.0.0.2", Server.Port, StandInServer.User, StandInServer.Password)
+        Assert.True(Slave.Login())
+        Assert.Equal("127.0.0.1", Slave.ServerName)
+    End Sub
+
+    <Fact>
+    Public Sub PowerMenuResumesASuspendedVMThroughItsStartEntry()
+        Dim Ref As String = VMRef("web01")
+        XenAPI.VM.suspend(Session, Ref)
+        Tree.SelectedNode = Child(Connect(), "web01")
+        Dim Menu As New DevComponents.DotNetBar.ButtonItem("PS", "PowerState")
+        Run(Browser, "GetPowerStates", Menu)
+        Browser.SwitchPowerState_PopupOpen(Menu, Nothing)
+        Run(Browser, "SwitchPowerState", Menu.SubItems(0), EventArgs.Empty)
+        Assert.True(WaitFor(Ref, XenAPI.vm_power_state.Running))
+    End Sub
+
+    <Fact>
+    Public Sub NewVMFromATemplateGetsTheChosenFreeDisk()
+        Dim Db01 As String = VMRef("db01"), Disk = XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, Db01)(0))
+        XenAPI.VM.async_hard_shutdown(Session, Db01)
+        Assert.True(WaitFor(Db01, XenAPI.vm_power_state.Halted))
+        XenAPI.VM.destroy(Session, Db01)
+        Using f As New fNewVM(CType(Child(Connect(), "xen1"), XENBrowser.XenServerNode))
+            Dim Templates As ComboBox = f.Controls.Find("Templates", True).Single()
+            Templates.SelectedIndex = Templates.FindStringExact("Debian Wheezy 7.0 (64-bit)")
+            f.Controls.Find("tDisplayName", True).Single().Text = "neu01"
+            Assert.True(CBool(Run(f, "CreateVM")))
+        End Using
+        Assert.Equal(Disk.opaque_ref, XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, VMRef("neu01")).Single()).opaque_ref)
     End Sub
 
     <Fact>
