@@ -1155,7 +1155,6 @@ Public Class XENBrowserControl
 
                 If Not Server Is Nothing Then
                     Dim Host As XenAPI.Host = XenAPI.Host.get_record(Server.Server.Session, Server.Host.opaque_ref)
-                    Host.opaque_ref = Server.Host.opaque_ref
 
                     ' The pool master is never removed; the check compares the fresh host record
                     ' with the pool's master reference.

@@ -266,14 +266,12 @@ Public Class fNewVM
                 Case "iso"
                     For Each vdiRef In result.VDIs
                         Dim RecordVDI As VDI = VDI.get_record(Session, vdiRef)
-                        RecordVDI.opaque_ref = vdiRef.opaque_ref
                         Dim NewItem As New DVDItem(result.name_label & " - " & RecordVDI.name_label, RecordVDI)
                         ISOItems.Items.Add(NewItem)
                     Next
                 Case "udev"
                     For Each vdiRef In result.VDIs
                         Dim RecordVDI As VDI = VDI.get_record(Session, vdiRef)
-                        RecordVDI.opaque_ref = vdiRef.opaque_ref
                         Dim NewItem As New DVDItem(result.name_label & " - " & RecordVDI.name_label & " as " & RecordVDI.location, RecordVDI)
                         ISOItems.Items.Add(NewItem)
                     Next
@@ -329,7 +327,6 @@ Public Class fNewVM
 
             For Each vdiRef In VDIs
                 Dim thisVDI As VDI = VDI.get_record(Session, vdiRef)
-                thisVDI.opaque_ref = vdiRef.opaque_ref
 
                 ' Attached disks stay in the list for information. Selecting one is refused at OK
                 ' through lblVMInfo.Tag.

@@ -101,7 +101,6 @@ Public Class fPoolProperties
             ' This is the master host record; it is used to bold the master in the list and to
             ' fill tServer.
             Dim ThisHost As XenAPI.Host = XenAPI.Host.get_record(Me.Server.Session, Me.PoolNode.Pool.master)
-            ThisHost.opaque_ref = Me.PoolNode.Pool.master.opaque_ref
             Dim ActHost As DevComponents.DotNetBar.ButtonItem
             ' Hosts
             Dim Hosts As Dictionary(Of XenRef(Of Host), Host) = Host.get_all_records(Me.Server.Session)
@@ -386,7 +385,6 @@ Public Class fPoolProperties
                 ' Tag holds the SR opaque ref string set in LoadProperties, so these two must stay
                 ' in step.
                 Dim SRData As XenAPI.SR = XenAPI.SR.get_record(Me.Server.Session, Me.ItemPanelStorage.SelectedItems(0).Tag)
-                SRData.opaque_ref = Me.ItemPanelStorage.SelectedItems(0).Tag
                 Dim msg As String = "Soll die gewählte Storage Repository (" & SRData.name_label & ") gelöscht werden?"
                 If SRData.PBDs.Count > 0 Then
                     msg &= vbCrLf & vbCrLf & "Achtung: Es sind noch Hosts (" & SRData.PBDs.Count & ") mit dem SR verbunden!"

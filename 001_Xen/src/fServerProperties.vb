@@ -86,7 +86,6 @@ Public Class fServerProperties
 
             Dim MenuItem As DevComponents.DotNetBar.ButtonItem
             Dim Host As XenAPI.Host = XenAPI.Host.get_record(Server.Session, ServerNode.Host.opaque_ref)
-            Host.opaque_ref = ServerNode.Host.opaque_ref
             ' This is the snapshot SaveChanges compares against to decide what to write.
             LastHostData = Host
             tServer.Text = Host.address

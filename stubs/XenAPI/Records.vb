@@ -94,7 +94,7 @@ Namespace XenAPI
         End Function
 
         Public Shared Function get_record(s As Session, _vm As String) As VM
-            Return [Get](Of VM)(s, "VM.get_record", _vm)
+            Return Record(Of VM)(s, "VM.get_record", _vm)
         End Function
 
         Public Shared Function get_by_uuid(s As Session, _uuid As String) As XenRef(Of VM)
@@ -242,7 +242,7 @@ Namespace XenAPI
         End Sub
 
         Public Shared Function get_record(s As Session, _vm_guest_metrics As String) As VM_guest_metrics
-            Return [Get](Of VM_guest_metrics)(s, "VM_guest_metrics.get_record", _vm_guest_metrics)
+            Return Record(Of VM_guest_metrics)(s, "VM_guest_metrics.get_record", _vm_guest_metrics)
         End Function
     End Class
 
@@ -257,7 +257,7 @@ Namespace XenAPI
         End Function
 
         Public Shared Function get_record(s As Session, _host As String) As Host
-            Return [Get](Of Host)(s, "host.get_record", _host)
+            Return Record(Of Host)(s, "host.get_record", _host)
         End Function
 
         Public Shared Function get_name_label(s As Session, _host As String) As String
@@ -308,7 +308,7 @@ Namespace XenAPI
         End Function
 
         Public Shared Function get_record(s As Session, _pool As String) As Pool
-            Return [Get](Of Pool)(s, "pool.get_record", _pool)
+            Return Record(Of Pool)(s, "pool.get_record", _pool)
         End Function
 
         Public Shared Sub set_name_label(s As Session, _pool As String, _label As String)
@@ -337,7 +337,7 @@ Namespace XenAPI
         End Function
 
         Public Shared Function get_record(s As Session, _sr As String) As SR
-            Return [Get](Of SR)(s, "SR.get_record", _sr)
+            Return Record(Of SR)(s, "SR.get_record", _sr)
         End Function
 
         Public Shared Function get_VDIs(s As Session, _sr As String) As List(Of XenRef(Of VDI))
@@ -368,7 +368,7 @@ Namespace XenAPI
         End Sub
 
         Public Shared Function get_record(s As Session, _vdi As String) As VDI
-            Return [Get](Of VDI)(s, "VDI.get_record", _vdi)
+            Return Record(Of VDI)(s, "VDI.get_record", _vdi)
         End Function
 
         Public Shared Function get_SR(s As Session, _vdi As String) As XenRef(Of SR)
@@ -417,7 +417,7 @@ Namespace XenAPI
         End Sub
 
         Public Shared Function get_record(s As Session, _vbd As String) As VBD
-            Return [Get](Of VBD)(s, "VBD.get_record", _vbd)
+            Return Record(Of VBD)(s, "VBD.get_record", _vbd)
         End Function
 
         Public Shared Function get_type(s As Session, _vbd As String) As vbd_type
@@ -454,7 +454,7 @@ Namespace XenAPI
         End Sub
 
         Public Shared Function get_record(s As Session, _vif As String) As VIF
-            Return [Get](Of VIF)(s, "VIF.get_record", _vif)
+            Return Record(Of VIF)(s, "VIF.get_record", _vif)
         End Function
     End Class
 
@@ -496,7 +496,7 @@ Namespace XenAPI
         End Function
 
         Public Shared Function get_record(s As Session, _pbd As String) As PBD
-            Return [Get](Of PBD)(s, "PBD.get_record", _pbd)
+            Return Record(Of PBD)(s, "PBD.get_record", _pbd)
         End Function
 
         Public Shared Function get_SR(s As Session, _pbd As String) As XenRef(Of SR)
@@ -531,7 +531,7 @@ Namespace XenAPI
         End Function
 
         Public Shared Function get_record(s As Session, _task As String) As Task
-            Return [Get](Of Task)(s, "task.get_record", _task)
+            Return Record(Of Task)(s, "task.get_record", _task)
         End Function
 
         Public Shared Function get_status(s As Session, _task As String) As task_status_type

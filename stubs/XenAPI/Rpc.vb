@@ -38,6 +38,12 @@ Namespace XenAPI
             Return Conv([Call](s, method, args), GetType(T))
         End Function
 
+        ' A record read by its ref carries that ref, as the callers of get_record expect.
+        Function Record(Of T)(s As Session, method As String, ref As String) As T
+            Record = [Get](Of T)(s, method, ref)
+            CObj(Record).opaque_ref = ref
+        End Function
+
         ' Wire value (XML-RPC decoded) -> field or result type.
         Function Conv(o As Object, t As Type) As Object
             If o Is Nothing OrElse t Is GetType(Object) Then Return o

@@ -268,7 +268,6 @@ Public Class XenServerNode : Inherits Node
             Else
                 Dim tPool As Pool
                 tPool = XenAPI.Pool.get_record(Session, XenEvent.opaqueRef)
-                tPool.opaque_ref = XenEvent.opaqueRef
                 Dim ChangedNode As XenPoolNode
                 ChangedNode = Browser.GetPoolNode(XenEvent.opaqueRef)
                 If Not ChangedNode Is Nothing Then
