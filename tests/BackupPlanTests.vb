@@ -41,17 +41,12 @@ Public Class BackupPlanTests
             VMID = Data.SaveVirtualMachine(1, UUID, VM)
         End If
         ' As fSchedule computes it for a plan that has not run yet: the next date is the start.
-        Dim cmd As New SQLiteCommand("", Data.Connection), Start As Date = Now.AddMinutes(-1)
+        Dim Start As Date = Now.AddMinutes(-1)
         Dim Values() As Object = {"DisplayName", Name, "ServerID", 1, "UUID", UUID, "VirtualMachineID", VMID, "Enabled", 1,
                                   "Compress", Compress, "CompressLevel", 2, "FileSavePath", Target, "FileSavePathSub", "sub",
                                   "StartDatum", Start, "NextBackupDate", Start, "Pattern", If(ScheduleType = 0, "", "1|"), "ScheduleType", ScheduleType,
                                   "VersionCount", Versions, "BackupType", CInt(BackupType), "KeepSubFolder", 1, "SubFolderName", "Current"}
-        For i As Integer = 0 To Values.Length - 1 Step 2
-            cmd.Parameters.AddWithValue(CStr(Values(i)), Values(i + 1))
-        Next
-        cmd.CommandText = Data.Build_SQL_INSERT_Command("Scheduler", cmd.Parameters)
-        cmd.ExecuteNonQuery()
-        Return CInt(New SQLiteCommand("SELECT last_insert_rowid()", Data.Connection).ExecuteScalar())
+        Return DataToolTests.Insert(Data, "Scheduler", Values)
     End Function
 
     ' One pass of the service, then waits until no backup thread is left.

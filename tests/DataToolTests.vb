@@ -17,7 +17,8 @@ Public Class DataToolTests
         Directory.Delete(Folder, True)
     End Sub
 
-    Private Function Insert(Table As String, ParamArray Values() As Object) As Integer
+    ' Inserts a row as the program's own code does, through Build_SQL_INSERT_Command; returns its ID.
+    Friend Shared Function Insert(Data As DataTool, Table As String, ParamArray Values() As Object) As Integer
         Dim cmd As New SQLiteCommand("", Data.Connection)
         For i As Integer = 0 To Values.Length - 1 Step 2
             cmd.Parameters.AddWithValue(CStr(Values(i)), Values(i + 1))
@@ -50,11 +51,11 @@ Public Class DataToolTests
 
     <Fact>
     Public Sub ScheduleAndItsJobsChangeStatus()
-        Dim ServerID As Integer = Insert("Servers", "ServerName", "127.0.0.1", "ServerPort", 8080, "ServerUserName", "root")
+        Dim ServerID As Integer = Insert(Data, "Servers", "ServerName", "127.0.0.1", "ServerPort", 8080, "ServerUserName", "root")
         Dim VMID As Integer = Data.SaveVirtualMachine(ServerID, "vm-uuid-1", "Debian")
-        Dim TaskID As Integer = Insert("Scheduler", "DisplayName", "Täglich", "ServerID", ServerID, "UUID", "vm-uuid-1",
+        Dim TaskID As Integer = Insert(Data, "Scheduler", "DisplayName", "Täglich", "ServerID", ServerID, "UUID", "vm-uuid-1",
                                        "VirtualMachineID", VMID, "Enabled", 1, "FileSavePath", Folder, "BackupType", 10)
-        Dim JobID As Integer = Insert("Jobs", "TaskID", TaskID, "JobType", eJobTypes.Backup, "JobStatus", DataTool.eJobStatus.Geplant)
+        Dim JobID As Integer = Insert(Data, "Jobs", "TaskID", TaskID, "JobType", eJobTypes.Backup, "JobStatus", DataTool.eJobStatus.Geplant)
 
         Assert.Equal(Folder, Data.GetTaskFolder(TaskID))
         Assert.Equal(XENBackup.eXenBackupType.VMBackupMeta, Data.GetTaskBackupType(TaskID))
@@ -73,10 +74,10 @@ Public Class DataToolTests
 
     <Fact>
     Public Sub StartUpCleansRunningJobs()
-        Dim Running As Integer = Insert("Jobs", "TaskID", 1, "JobType", eJobTypes.Backup, "JobStatus", DataTool.eJobStatus.Running)
-        Dim Import As Integer = Insert("Jobs", "TaskID", 0, "JobType", eJobTypes.Restore, "JobStatus", DataTool.eJobStatus.Running)
-        Dim Done As Integer = Insert("Jobs", "TaskID", 1, "JobType", eJobTypes.Restore, "JobStatus", DataTool.eJobStatus.Abgeschlossen)
-        Insert("JobProgress", "JobID", Running, "ThreadGUID", "g1")
+        Dim Running As Integer = Insert(Data, "Jobs", "TaskID", 1, "JobType", eJobTypes.Backup, "JobStatus", DataTool.eJobStatus.Running)
+        Dim Import As Integer = Insert(Data, "Jobs", "TaskID", 0, "JobType", eJobTypes.Restore, "JobStatus", DataTool.eJobStatus.Running)
+        Dim Done As Integer = Insert(Data, "Jobs", "TaskID", 1, "JobType", eJobTypes.Restore, "JobStatus", DataTool.eJobStatus.Abgeschlossen)
+        Insert(Data, "JobProgress", "JobID", Running, "ThreadGUID", "g1")
 
         Assert.True(Data.DeleteThreads())
         Assert.Null(Data.GetDataRow("SELECT * FROM JobProgress"))

@@ -50,15 +50,9 @@ Public Class RestoreTests
 
     ' A planned import job as fImportVM writes it; returns its ID.
     Private Function PlanImport(FileName As String, Parameters As String) As Integer
-        Dim cmd As New SQLiteCommand("", Data.Connection)
         Dim Values As Object() = {"TaskID", 0, "UUID", "", "ServerID", ServerID, "MachineID", 0, "StartDatum", Now.AddMinutes(-1), "JobType", 1, "JobStatus", DataTool.eJobStatus.Waiting,
                                   "FileName", FileName, "MachineName", "x", "ServerName", "Pool", "DisplayName", "x", "Parameters", Parameters}
-        For i As Integer = 0 To Values.Length - 1 Step 2
-            cmd.Parameters.AddWithValue(CStr(Values(i)), Values(i + 1))
-        Next
-        cmd.CommandText = Data.Build_SQL_INSERT_Command("Jobs", cmd.Parameters)
-        cmd.ExecuteNonQuery()
-        Return CInt(New SQLiteCommand("SELECT last_insert_rowid()", Data.Connection).ExecuteScalar())
+        Return DataToolTests.Insert(Data, "Jobs", Values)
     End Function
 
     ' Runs the service's restore pass and waits until the job has left Planned/Running.

@@ -25,13 +25,6 @@ Public Class SettingsTests
         Return T.GetField(Name, Flags).GetValue(Target)
     End Function
 
-    Private Shared Function FreePort() As Integer
-        Dim Listener As New TcpListener(IPAddress.Loopback, 0)
-        Listener.Start()
-        FreePort = CType(Listener.LocalEndpoint, IPEndPoint).Port
-        Listener.Stop()
-    End Function
-
     <Fact>
     Public Sub GeneralSettingsAreReadBackAndSeenByTheService()
         Dim Db As New DataTool(String.Format("Data Source={0};Version=3;", Path.Combine(Folder, "gui.db3")))
@@ -61,7 +54,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub ServiceOpensTheNewDatabaseOnUpdateDatabase()
         Dim NewDb As String = Path.Combine(Folder, "second.db3")
-        XENBackupSettings.ServicePort = FreePort()
+        XENBackupSettings.ServicePort = StartTests.FreePort()
         XENBackupSettings.DatabaseForcedFile = NewDb
         Using Server As New XenBackupServer2
             Dim Client As New XenBackupController(True)
@@ -99,7 +92,7 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub UpdateCheckTellsANewerVersionOnly()
-        Dim Port As Integer = FreePort()
+        Dim Port As Integer = StartTests.FreePort()
         Dim Body As String = String.Empty
         Using Http As New HttpListener
             Http.Prefixes.Add("http://127.0.0.1:" & Port & "/")
