@@ -1,5 +1,5 @@
-' Stand-in for the Progress library that ProjectInstaller imports: its ShowProgress window and the
-' Win32 service manager declarations (advapi32, Windows only) that set the recovery actions.
+' The Progress namespace that ProjectInstaller imports: its ShowProgress window and the Win32
+' service manager declarations (advapi32, Windows only) that set the service's recovery actions.
 Namespace Global.Progress
 
     ''' <summary>

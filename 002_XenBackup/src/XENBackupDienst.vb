@@ -242,13 +242,6 @@ Module Logging
     End Function
 
     ''' <summary>
-    ''' Logs a XenAPI task with its error_info lines, ErrorCode 888.
-    ''' </summary>
-    Public Function LogTaskEvent(ByVal State As enLogState, ByVal Task As XenAPI.Task) As Boolean
-        Return LogEvent(State, "Task", 888, Task.name_label, "Task Description: " & Task.name_label & vbNewLine & Join(Task.error_info, vbNewLine))
-    End Function
-
-    ''' <summary>
     ''' Prüft, ob ein Job am Sichern ist
     ''' </summary>
     Public Function CheckIfJobGeplantExists(ByVal TaskID As Integer) As Boolean
