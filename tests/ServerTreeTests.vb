@@ -136,9 +136,13 @@ Public Class ServerTreeTests
             Dim Templates As ComboBox = f.Controls.Find("Templates", True).Single()
             Templates.SelectedIndex = Templates.FindStringExact("Debian Wheezy 7.0 (64-bit)")
             f.Controls.Find("tDisplayName", True).Single().Text = "neu01"
+            Dim ISOs As ComboBox = f.Controls.Find("ISOItems", True).Single()
+            ISOs.SelectedIndex = ISOs.FindString("ISO library - ")
             Assert.True(CBool(Run(f, "CreateVM")))
         End Using
-        Assert.Equal(Disk.opaque_ref, XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, VMRef("neu01")).Single()).opaque_ref)
+        Dim Drives = XenAPI.VM.get_VBDs(Session, VMRef("neu01")).Select(Function(b) XenAPI.VBD.get_record(Session, b)).OrderBy(Function(b) b.userdevice).ToList()
+        Assert.Equal(Disk.opaque_ref, Drives(0).VDI.opaque_ref)
+        Assert.Equal(New XenAPI.vbd_type() {XenAPI.vbd_type.Disk, XenAPI.vbd_type.CD}, Drives.Select(Function(b) b.type).ToArray())
     End Sub
 
     <Fact>
@@ -178,11 +182,27 @@ Public Class ServerTreeTests
     Public Sub DeletingAVMWaitsForItsDestroyTaskThroughTheTaskListener()
         Connect()
         Dim Ref As String = VMRef("test01"), Vdi = XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, Ref)(0))
-        Dim Task As New XenTaskListener(1, "VM löschen", "", XenAPI.VM.async_destroy(Session, Ref), False)
+        Dim Task As New XenTaskListener(1, "VM löschen", "", XenAPI.VM.async_destroy(Session, Ref), False), Gone As New Threading.ManualResetEvent(False)
+        AddHandler Task.TaskGone, Sub() Gone.Set()
         Task.Start()
         Task.WaitUntilDone(20000)
         Assert.Equal(XenAPI.task_status_type.success, Task.TaskStatus)
+        Assert.True(Gone.WaitOne(20000))
+        Assert.Throws(Of XenAPI.Failure)(Function() XenAPI.Task.get_status(Session, Task.Task)) ' the program's own task is destroyed
         Assert.DoesNotContain(Ref, XenAPI.VM.get_all_records(Session).Keys.Select(Function(v) v.opaque_ref))
         Assert.Contains(Vdi.opaque_ref, VDIs())
+    End Sub
+
+    <Fact>
+    Public Sub ProgressWatcherLeavesTheServicesTaskToItsOwner()
+        Dim Task As XenAPI.XenRef(Of XenAPI.Task) = XenAPI.VM.async_start(Session, VMRef("test01"), False, False)
+        Dim Watcher As New SessionItem(1), Listeners As IDictionary = Watcher.GetType().GetField("knowntasks", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Watcher)
+        Run(Watcher, "TaskProgress", Task.opaque_ref, "")
+        For i As Integer = 1 To 100
+            If Listeners.Count = 0 Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.Equal(0, Listeners.Count)
+        Assert.Equal(XenAPI.task_status_type.success, XenAPI.Task.get_status(Session, Task))
     End Sub
 End Class

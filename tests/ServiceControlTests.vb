@@ -113,4 +113,18 @@ Public Class ServiceControlTests
             Assert.Equal("PING", Box.Text)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub JobListDropsTheRowOfAJobTheServiceNoLongerLists()
+        Using Control As New JobListControl
+            Dim Job As String = "<JobItem ID=""{0}"" Status=""0"" JobType=""0"" Type=""Plan {0}"" StartDate=""" & CStr(Now.AddHours(1)) & """><ServerItem ID=""1"" Name=""xen1"" /><VMItem Name=""vm{0}"" /></JobItem>"
+            Dim List = Function(IDs As Integer()) "<?xml version=""1.0""?><JobList>" & String.Concat(IDs.Select(Function(i) String.Format(Job, i))) & "</JobList>"
+            Dim Grid As Windows.Forms.DataGridView = Field(Control, "_DataGridView1")
+            Call_(Control, "UpdateView_XML", List({1, 2}))
+            Assert.Equal(2, Grid.Rows.Count)
+            Call_(Control, "UpdateView_XML", List({2}))
+            Assert.Equal("Plan 2", CType(Grid.Rows(0).Cells("Was").Value, String))
+            Assert.Equal(1, Grid.Rows.Count)
+        End Using
+    End Sub
 End Class

@@ -645,14 +645,18 @@ Public Class JobListControl
                     DataGridView1.ResumeLayout()
                 End Try
                 ' Changed cell values do not re-sort the grid by themselves, so the current column
-                ' and direction are applied again.
+                ' and direction are applied again. Mono sorts without SortCompare and fails on the
+                ' progress cells; the rows then keep their order.
                 If DataGridView1.SortedColumn IsNot Nothing Then
-                    Select Case DataGridView1.SortOrder
-                        Case SortOrder.Ascending
-                            DataGridView1.Sort(DataGridView1.SortedColumn, System.ComponentModel.ListSortDirection.Ascending)
-                        Case SortOrder.Descending
-                            DataGridView1.Sort(DataGridView1.SortedColumn, System.ComponentModel.ListSortDirection.Descending)
-                    End Select
+                    Try
+                        Select Case DataGridView1.SortOrder
+                            Case SortOrder.Ascending
+                                DataGridView1.Sort(DataGridView1.SortedColumn, System.ComponentModel.ListSortDirection.Ascending)
+                            Case SortOrder.Descending
+                                DataGridView1.Sort(DataGridView1.SortedColumn, System.ComponentModel.ListSortDirection.Descending)
+                        End Select
+                    Catch ex As InvalidOperationException
+                    End Try
                 End If
 
             End If

@@ -124,11 +124,14 @@ Public Class SessionItem
     Private Sub listentask(ByVal TaskRef As String, ByVal VMUUID As String)
 
         Dim Taskobj As New XenRef(Of XenAPI.Task)(TaskRef)
-        Dim Task As New XenTaskListener(ServerID, "Task", "", Taskobj, True)
+        Dim Task As New XenTaskListener(ServerID, "Task", "", Taskobj, False)
         Task.HostUUID = VMUUID
         Task.AutoResolveHostProperties = True
+        ' The task belongs to the service, which destroys it itself.
+        Task.DestroyWhenDone = False
         AddHandler Task.TaskGone, AddressOf TaskGone
         knowntasks.Add(TaskRef, Task)
+        Task.Start()
     End Sub
 
     ''' <summary>

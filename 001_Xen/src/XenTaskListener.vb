@@ -10,6 +10,10 @@ Public Class XenTaskListener
     Public Event TaskGone(ByVal sender As Object, ByVal e As EventArgs)
     Public Property HostUUID As String = String.Empty
     Public Property AutoResolveHostProperties As Boolean = False
+    ''' <summary>
+    ''' False for a listener that only watches another program's task: that task is left to its owner.
+    ''' </summary>
+    Public Property DestroyWhenDone As Boolean = True
 
     Private ServerID As Integer = 0
     Private hostdictionary As New Dictionary(Of String, String)
@@ -203,9 +207,9 @@ Public Class XenTaskListener
             End Try
         End While
         Try
-            ' The task is destroyed after every terminal state, so its status and error info
-            ' cannot be queried afterwards.
-            If _Task Is Nothing = False Then XenAPI.Task.destroy(Session, _Task)
+            ' A task of the program's own is destroyed after every terminal state, so its status
+            ' and error info cannot be queried afterwards.
+            If _Task Is Nothing = False AndAlso DestroyWhenDone Then XenAPI.Task.destroy(Session, _Task)
         Catch ex As Exception
 
         End Try

@@ -176,7 +176,7 @@ Public Class fNewVM
                 ' Create DVD
                 Dim DVDVBD As New VBD
                 DVDVBD.bootable = True
-                DVDVBD.type = vbd_type.Disk
+                DVDVBD.type = vbd_type.CD
                 DVDVBD.mode = vbd_mode.RO
                 DVDVBD.userdevice = "1"
                 DVDVBD.VDI = New XenRef(Of VDI)(TryCast(TryCast(ISOItems.SelectedItem, DVDItem).ValueObject, VDI).opaque_ref)
