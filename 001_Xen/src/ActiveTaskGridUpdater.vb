@@ -64,15 +64,15 @@ Public Class TaskGridUpdater
     End If
   End Sub
   Private Sub ThreadSafeRefreshGrid()
+    Dim SQLCommand As New SQLite.SQLiteCommand
+    Dim ReaderVM As SQLite.SQLiteDataReader = Nothing
     Try
-      Dim SQLCommand As New SQLite.SQLiteCommand
       Dim sqlstr As String = String.Empty
       Dim Servername As String = String.Empty
       Dim i As Integer = 0
       Dim wo As Integer = -1
       Dim lastbackupdate As String = String.Empty
       Dim LastBackupIsMissed As Boolean = False
-      Dim ReaderVM As SQLite.SQLiteDataReader
 
       Dim NewTaskListe As New List(Of ThreadTaskItem)
 
@@ -98,7 +98,7 @@ Public Class TaskGridUpdater
               End If
               .Enabled = ReaderVM("Enabled")
               .ID = ReaderVM("SchedulerID")
-              .TaskName = ReaderVM("SchedulerTaskname")
+              .TaskName = MainApp.XenDataTool.CheckNull(ReaderVM("SchedulerTaskname"), "(unbenannt)")
               .ServerID = MainApp.XenDataTool.CheckNull(ReaderVM("SchedulerSRVID"), 0)
               .ServerName = MainApp.XenDataTool.GetServername(.ServerID)
               .VMName = vmname
@@ -205,6 +205,8 @@ Public Class TaskGridUpdater
     Catch ex As Exception
 
     Finally
+      If ReaderVM IsNot Nothing AndAlso Not ReaderVM.IsClosed Then ReaderVM.Close()
+      SQLCommand.Dispose()
       ' This runs even when the refresh failed. It re-applies the current sort column and
       ' direction so that added and changed rows move into place.
       If _TaskGrid.SortedColumn IsNot Nothing Then
@@ -235,13 +237,13 @@ Public Class TaskGridUpdater
       ' Restore items are compared only by JobID. The ElseIf keeps their ID of 0 from matching a
       ' scheduler row.
       If TypeOf TaskListe.Item(i) Is TaskRestoreItem Then
-        If CType(TaskListe.Item(i), TaskRestoreItem).JobID = TProperty Then
+        If TypeOf Row.Cells("TASKID").Tag Is TaskRestoreItem AndAlso CType(TaskListe.Item(i), TaskRestoreItem).JobID = TProperty Then
           TaskListe.Item(i).ItemDone = True
           currentTask = TaskListe.Item(i)
           Found = True
           Exit For
         End If
-      ElseIf TaskListe.Item(i).ID = TProperty Then
+      ElseIf Not TypeOf Row.Cells("TASKID").Tag Is TaskRestoreItem AndAlso TaskListe.Item(i).ID = TProperty Then
         TaskListe.Item(i).ItemDone = True
         currentTask = TaskListe.Item(i)
         Found = True
@@ -511,9 +513,9 @@ Namespace Xen.Backup
       For Each Entry As DictionaryEntry In TaskThreads
         Dim tmpThread As Threading.Thread = CType(Entry.Value, Threading.Thread)
         Dim tmpKey As String = CStr(Entry.Key)
-        ' Only threads with SuspendRequested set are aborted, and their entries stay in
+        ' Every thread that is still alive is aborted, and the entries stay in
         ' TaskThreads.
-        If (tmpThread.ThreadState And Threading.ThreadState.SuspendRequested) = Threading.ThreadState.SuspendRequested Then
+        If tmpThread.IsAlive Then
           tmpThread.Abort()
         End If
       Next
