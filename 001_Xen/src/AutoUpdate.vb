@@ -15,7 +15,8 @@ Public Class AutoUpdate
 
         Const ini As String = "update.txt"
         Dim distfile As String
-        s_Path = CStr(My.Computer.Registry.GetValue(KEY_PARENT, "UpdateRemotePath", "http://www.evrolor.example/updates/xenbackup/1.0/"))
+        s_Path = CStr(My.Computer.Registry.GetValue(KEY_PARENT, "UpdateRemotePath", Nothing))
+        If s_Path Is Nothing Then s_Path = "http://www.evrolor.example/updates/xenbackup/1.0/"
         If Not s_Path.EndsWith("/") Then
             s_Path &= "/"
         End If
@@ -42,9 +43,9 @@ Public Class AutoUpdate
         Dim returnValue As Boolean = False
         Try
             Dim oWClient As New System.Net.WebClient
-            Dim reader As New IO.StreamReader(oWClient.OpenRead(ps_Path & ini))
-            distfile = reader.ReadToEnd
-            reader.Close()
+            Using reader As New IO.StreamReader(oWClient.OpenRead(ps_Path & ini))
+                distfile = reader.ReadToEnd
+            End Using
             If distfile <> String.Empty Then
                 Dim lines() As String = Split(distfile, vbCr)
                 If "PRODUCT" = GetValue(0, lines(0)) And "XENBACKUP" = GetValue(1, lines(0)) Then
