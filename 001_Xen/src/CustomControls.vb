@@ -158,6 +158,10 @@ Public Class DataGridViewProgressCell
                 Dim progressRect As Rectangle = New Rectangle(HilightRect.X + 1, HilightRect.Y + 2, PrgWidth, HilightRect.Height - 4)
 
                 g.FillRectangle(b, progressRect)
+                b.Dispose()
+                drawBrushBullar.Dispose()
+                drawBrush.Dispose()
+                drawBrushSel.Dispose()
 
                 ' Under 25 pixels the bar barely reaches the label drawn at X + 6, so the text
                 ' uses the window text colour; from 25 up it is white on the blue.
@@ -179,7 +183,7 @@ Public Class DataGridViewProgressCell
 
             Else
                 If Me.DataGridView.CurrentCell IsNot Nothing AndAlso Me.DataGridView.CurrentCell.RowIndex = rowIndex Then
-                    g.DrawString(intptg.ToString + "%", cellStyle.Font, New SolidBrush(cellStyle.SelectionForeColor), CType(cellBounds.X + 6, Single), CType(cellBounds.Y + 4, Single))
+                    g.DrawString(intptg.ToString + "%", cellStyle.Font, drawBrushSel, CType(cellBounds.X + 6, Single), CType(cellBounds.Y + 4, Single))
                 Else
                     g.DrawString(intptg.ToString + "%", cellStyle.Font, drawBrush, CType(cellBounds.X + 6, Single), CType(cellBounds.Y + 4, Single))
                 End If
@@ -191,6 +195,10 @@ Public Class DataGridViewProgressCell
                 g.DrawString(m_NotRunningText, cellStyle.Font, drawBrush, CType(cellBounds.X + 6, Single), CType(cellBounds.Y + 4, Single))
             End If
         End If
+
+        backColorBrush.Dispose()
+        drawBrushSel.Dispose()
+        If Not (Running AndAlso ptg > 0) Then drawBrush.Dispose()
 
     End Sub 'Paint
 
