@@ -66,8 +66,8 @@ Public Class EventLogUpdater
     End Sub
 
     Private Sub ThreadSafeRefreshGrid()
-        Dim Command As SQLite.SQLiteCommand
-        Dim DataReader As SQLite.SQLiteDataReader
+        Dim Command As SQLite.SQLiteCommand = Nothing
+        Dim DataReader As SQLite.SQLiteDataReader = Nothing
         Dim TaskName As String = String.Empty
         Dim ErrorText As String = String.Empty
         Dim i As Integer = 0
@@ -82,6 +82,7 @@ Public Class EventLogUpdater
         ' later passes read oldest first and insert at index 0, so the newest entry ends up at the
         ' top either way.
         Dim OldestFirst As Boolean = _LastLogDate = Date.MinValue
+        Dim NewLastLogDate As Date = _LastLogDate
 
         SortMode = IIf(OldestFirst, "DESC", "ASC")
 
@@ -102,9 +103,8 @@ Public Class EventLogUpdater
                 XenDataTool.Connection.Open()
             End If
 
-            ' set the cut off for further inclusion of new logs correctly before reading the last logs
+            ' the cut off for further inclusion of new logs is taken from the newest log actually read
             ' to get a reliable result set!
-            _LastLogDate = Now
 
             DataReader = Command.ExecuteReader
 
@@ -182,8 +182,15 @@ Public Class EventLogUpdater
                     ' increase event log counter
                     _EventLogCounter += 1
 
+                    If CDate(DataReader("LoggingDate")) > NewLastLogDate Then
+                        NewLastLogDate = CDate(DataReader("LoggingDate"))
+                    End If
+                    If Not OldestFirst Then _LastLogDate = NewLastLogDate
+
 
                 Loop
+
+                _LastLogDate = NewLastLogDate
 
                 'scroll to first loaded log entry
                 If OldestFirst Then
@@ -219,6 +226,9 @@ Public Class EventLogUpdater
 
         Catch ex As Exception
 
+        Finally
+            If Not DataReader Is Nothing Then DataReader.Close()
+            If Not Command Is Nothing Then Command.Dispose()
         End Try
 
     End Sub
@@ -231,7 +241,7 @@ Public Class EventLogUpdater
 
         If hti.Type = DataGridViewHitTestType.Cell And hti.RowIndex >= 0 Then
 
-            If Not Grid.Rows(hti.RowIndex).Selected = True Then
+            If Not Grid.Rows(hti.RowIndex).Selected = True AndAlso Grid.SelectedRows.Count > 0 Then
                 Grid.CurrentCell = _
                 Grid.Rows(Grid.SelectedRows(0).Index). _
                 Cells(hti.ColumnIndex)
