@@ -127,4 +127,31 @@ Public Class ServiceControlTests
             Assert.Equal(1, Grid.Rows.Count)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub FinishedJobsListShowsAJobThatFinishesAfterANewerOne()
+        Dim MainAppField = GetType(fMain).Assembly.GetType("MainApp").GetField("XenDataTool", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+        Using Data As New DataTool(String.Format("Data Source={0};Version=3;", Path.Combine(Folder, "jobs.db3"))), Grid As New DevComponents.DotNetBar.Controls.DataGridViewX With {.AllowUserToAddRows = False}
+            Data.CheckUpdate()
+            MainAppField.SetValue(Nothing, Data)
+            Grid.Columns.Add(New Windows.Forms.DataGridViewImageColumn With {.Name = "IMG"})
+            For Each Name As String In {"Server", "Type", "ID", "Status", "Size", "FileName", "Auftragsbezeichnung", "StartDatum", "EndDatum", "Dauer"}
+                Grid.Columns.Add(Name, Name)
+            Next
+            Dim Job = Sub(Status As DataTool.eJobStatus) DataToolTests.Insert(Data, "Jobs", "TaskID", 0, "StartDatum", Now, "JobType", 0, "JobStatus", Status, "MachineName", "vm", "ServerName", "xen1", "DisplayName", "Plan")
+            Dim SetStatus = Sub(ID As Integer, Status As DataTool.eJobStatus) Call New SQLiteCommand("UPDATE Jobs SET JobStatus=" & CInt(Status) & " WHERE ID=" & ID, Data.Connection).ExecuteNonQuery()
+            Job(DataTool.eJobStatus.Done) : Job(DataTool.eJobStatus.Running) : Job(DataTool.eJobStatus.Waiting)
+            Dim Updater As New FinishedAuftraegeUpdater(Grid)
+            Call_(Updater, "ThreadSafeRefreshGrid")
+            Job(DataTool.eJobStatus.Done)
+            Call_(Updater, "ThreadSafeRefreshGridUpdate")
+            SetStatus(2, DataTool.eJobStatus.Failed)
+            Call_(Updater, "ThreadSafeRefreshGridUpdate")
+            SetStatus(3, DataTool.eJobStatus.Canceled)
+            Call_(Updater, "ThreadSafeRefreshGridUpdate")
+            Call_(Updater, "ThreadSafeRefreshGridUpdate")
+            MainAppField.SetValue(Nothing, Nothing)
+            Assert.Equal({3, 2, 4, 1}, Grid.Rows.Cast(Of Windows.Forms.DataGridViewRow).Select(Function(r) CInt(r.Cells("ID").Value)))
+        End Using
+    End Sub
 End Class

@@ -14,6 +14,7 @@ Public Class FinishedAuftraegeUpdater
     Private _FinishedJobsGrid As DataGridViewX
     Private _FinishedJobsCounter As Integer = 0
     Private LastDataRequestID As Integer = 0
+    Private ShownJobIDs As New Dictionary(Of Integer, Boolean)
 
     ReadOnly Property FinishedJobsGrid() As DataGridViewX
         Get
@@ -100,6 +101,9 @@ Public Class FinishedAuftraegeUpdater
             End If
 
         Catch ex As Exception
+            ' A failed load leaves the grid empty so that the periodic update fills it from the start.
+            _FinishedJobsGrid.Rows.Clear()
+            ShownJobIDs.Clear()
         Finally
             _FinishedJobsGrid.ResumeLayout()
             ' Zero is the default position after a refresh, so only a scrolled position is
@@ -110,7 +114,7 @@ Public Class FinishedAuftraegeUpdater
     End Sub
 
     ''' <summary>
-    ''' Adds only jobs with an ID above the highest one already shown.
+    ''' Adds only jobs that are not already shown.
     ''' </summary>
     Private Sub ThreadSafeRefreshGridUpdate()
         Dim ThrowOutData As New DataTable
@@ -119,6 +123,16 @@ Public Class FinishedAuftraegeUpdater
 
         Try
             Try
+                ' The lowest running or planned job is read first. Every job below it has
+                ' finished by now and is fetched in this pass, so the next pass starts there; with
+                ' no such job, it starts after the newest job.
+                SqlCommand = New SQLiteCommand("SELECT IFNULL(MIN(ID), (SELECT MAX(ID) + 1 FROM Jobs)) FROM Jobs WHERE (JobStatus=?) OR (JobStatus=?)", MainApp.XenDataTool.Connection)
+                SqlCommand.Parameters.Add("JobStatus1", DbType.Int32).Value = DataTool.eJobStatus.Running
+                SqlCommand.Parameters.Add("JobStatus2", DbType.Int32).Value = DataTool.eJobStatus.Paused
+                If MainApp.XenDataTool.Connection.State <> ConnectionState.Open Then MainApp.XenDataTool.Connection.Open()
+                Dim LowestOpenID As Object = SqlCommand.ExecuteScalar
+                SqlCommand.Dispose()
+
                 SqlCommand = New SQLiteCommand
                 SqlCommand.Connection = MainApp.XenDataTool.Connection
                 SqlCommand.CommandText = "SELECT * FROM Jobs " & _
@@ -134,12 +148,14 @@ Public Class FinishedAuftraegeUpdater
                     ' Rows arrive in ascending start order and each is inserted at the top, so the
                     ' latest job ends up first, matching the descending order of the full load.
                     For CopyCounter As Integer = 0 To ThrowOutData.Rows.Count - 1
+                        If ShownJobIDs.ContainsKey(CInt(ThrowOutData.Rows(CopyCounter).Item("ID"))) Then Continue For
                         'Eine neue Zeile einfügen
                         _FinishedJobsGrid.Rows.Insert(0)
                         'In die neue Zeile die Daten übertragen
                         UpdateGridRow(ThrowOutData.Rows(CopyCounter), _FinishedJobsGrid.Rows(0))
                     Next
                 End If
+                If Not IsDBNull(LowestOpenID) Then LastDataRequestID = CInt(LowestOpenID) - 1
 
                 DataAdapter.Dispose()
 
@@ -150,9 +166,9 @@ Public Class FinishedAuftraegeUpdater
     End Sub
 
     Private Sub UpdateGridRow(ByVal DataRow As DataRow, ByVal GridRow As DataGridViewRow)
-        ' The periodic query only fetches IDs above this value, so each finished job is added to
-        ' the grid once and is not refetched later.
-        If MainApp.XenDataTool.CheckNull(DataRow.Item("ID"), New DateTime) > LastDataRequestID Then LastDataRequestID = DataRow.Item("ID")
+        ' Shown IDs are recorded so that the periodic query adds each finished job to the grid
+        ' only once.
+        ShownJobIDs(CInt(DataRow.Item("ID"))) = True
 
         'Serverinformationen
         GridRow.Cells("Server").Value = DataRow.Item("ServerName")
