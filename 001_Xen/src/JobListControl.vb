@@ -198,7 +198,7 @@ Public Class JobListControl
                             InfoText &= " bei " & DisplayTool.ConvertBytes(CLng(BytesDone / RemainTime.TotalSeconds)) & "/s "
                         End If
                     Case Xen.Backup.eJobTypes.Move
-                        If BytesDone = SavedBytes Then
+                        If BytesDone = SavedBytes OrElse SavedBytes <= 0 OrElse BytesDone <= 0 Then
                             InfoText &= "Dateigröße: " & DisplayTool.ConvertBytes(SavedBytes)
                         Else
                             InfoText &= "Dateigröße: " & DisplayTool.ConvertBytes(SavedBytes) & " (Kompressionsrate: " & (100 - Int(SavedBytes / BytesDone * 100)) & " %)"
@@ -241,11 +241,11 @@ Public Class JobListControl
                     Dim dTotalMins As Decimal = CDec(TotalBytes - BytesDone) / dBytesPerMin
                     ' Keeps only the fraction of a minute and turns it into seconds. Example: 650
                     ' MB left at 40 MB per minute gives 16.25 minutes, so 15 seconds and an
-                    ' estimate of 00:16:15. When the fraction rounds to zero, BackupDuration stays
+                    ' estimate of 00:16:15. When no time is left, BackupDuration stays
                     ' at zero and the text below is used instead.
                     Dim dTotalSeconds As Decimal = (Math.Round(dTotalMins, 2) - Fix(Math.Round(dTotalMins, 2))) * 60
-                    If dTotalSeconds > Decimal.Zero Then
-                        BackupDuration = New TimeSpan(0, CInt(Int(dTotalMins)), CInt(dTotalSeconds))
+                    If dTotalMins > Decimal.Zero Then
+                        BackupDuration = New TimeSpan(0, CInt(Fix(Math.Round(dTotalMins, 2))), CInt(dTotalSeconds))
                     End If
 
                 End If
@@ -705,21 +705,25 @@ Public Class JobListControl
                 Try
                     Dim ServiceControl As New XenBackupController(True)
                     If ServiceControl.IsConnected Then
-                        ' For a running job, the stored progress is deleted only when the cancel
-                        ' call reports success. For a planned job it is deleted whatever the call
-                        ' returns.
-                        If SelectedItemRunning Then
-                            If ServiceControl.CancelJob2(SelectedItemServerID, SelectedItemTaskGUID, SelectedItemTaskUUID, SelectedItemJobID) Then
+                        Try
+                            ' For a running job, the stored progress is deleted only when the cancel
+                            ' call reports success. For a planned job it is deleted whatever the call
+                            ' returns.
+                            If SelectedItemRunning Then
+                                If ServiceControl.CancelJob2(SelectedItemServerID, SelectedItemTaskGUID, SelectedItemTaskUUID, SelectedItemJobID) Then
+                                    MainApp.XenDataTool.DeleteJobProgressByJobID(SelectedItemJobID)
+                                End If
+                            Else
+                                ServiceControl.CancelJob2(SelectedItemServerID, SelectedItemTaskGUID, SelectedItemTaskUUID, SelectedItemJobID)
                                 MainApp.XenDataTool.DeleteJobProgressByJobID(SelectedItemJobID)
                             End If
-                        Else
-                            ServiceControl.CancelJob2(SelectedItemServerID, SelectedItemTaskGUID, SelectedItemTaskUUID, SelectedItemJobID)
-                            MainApp.XenDataTool.DeleteJobProgressByJobID(SelectedItemJobID)
-                        End If
-                        ServiceControl.Disconnect()
+                        Finally
+                            ServiceControl.Disconnect()
+                        End Try
                     End If
                     ServiceControl = Nothing
                 Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.Critical)
                 End Try
             End If
         End If
@@ -763,18 +767,22 @@ Public Class JobListControl
                 Try
                     Dim ServiceControl As New XenBackupController(True)
                     If ServiceControl.IsConnected Then
-                        If SelectedItemRunning Then
-                            If ServiceControl.CancelJob2(SelectedItemServerID, SelectedItemTaskGUID, SelectedItemTaskUUID, SelectedItemJobID) Then
+                        Try
+                            If SelectedItemRunning Then
+                                If ServiceControl.CancelJob2(SelectedItemServerID, SelectedItemTaskGUID, SelectedItemTaskUUID, SelectedItemJobID) Then
+                                    MainApp.XenDataTool.DeleteJobProgressByJobID(SelectedItemJobID)
+                                End If
+                            Else
+                                ServiceControl.CancelJob2(SelectedItemServerID, SelectedItemTaskGUID, SelectedItemTaskUUID, SelectedItemJobID)
                                 MainApp.XenDataTool.DeleteJobProgressByJobID(SelectedItemJobID)
                             End If
-                        Else
-                            ServiceControl.CancelJob2(SelectedItemServerID, SelectedItemTaskGUID, SelectedItemTaskUUID, SelectedItemJobID)
-                            MainApp.XenDataTool.DeleteJobProgressByJobID(SelectedItemJobID)
-                        End If
-                        ServiceControl.Disconnect()
+                        Finally
+                            ServiceControl.Disconnect()
+                        End Try
                     End If
                     ServiceControl = Nothing
                 Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.Critical)
                 End Try
             End If
         End If
@@ -814,9 +822,10 @@ Public Class JobListControl
                 ' The row is selected on any mouse button, so a right click also targets the row
                 ' under the cursor.
                 DataGridView1.Rows(HitInfo.RowIndex).Selected = True
-                DataGridView1.CurrentCell = DataGridView1.Rows(HitInfo.RowIndex).Cells(HitInfo.ColumnIndex)
+                If HitInfo.ColumnIndex > -1 Then
+                    DataGridView1.CurrentCell = DataGridView1.Rows(HitInfo.RowIndex).Cells(HitInfo.ColumnIndex)
+                End If
 
-            End If
             SelectedItemJobID = rowitem.JobID
             SelectedItemRunning = rowitem.Running
             SelectedItemVMName = rowitem.VMName
@@ -848,6 +857,7 @@ Public Class JobListControl
                     End If
                 Case Windows.Forms.MouseButtons.Left
             End Select
+            End If
         End If
     End Sub
 
