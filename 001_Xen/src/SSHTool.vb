@@ -67,6 +67,7 @@ Public Class SSHTool
 				End Select
 			Catch ex As Exception
 				MessageBox.Show(ex.Message, "SSH", MessageBoxButtons.OK, MessageBoxIcon.Error)
+				If SSHClient IsNot Nothing Then SSHClient.Close()
 			End Try
 		Finally
 
@@ -82,9 +83,18 @@ Public Class SSHTool
 				SSHClient.Password = server.ServerPassword
 				'/var/xapi/state.db
 				Dim tmpFile As String = Path.GetTempFileName
-				SSHClient.Connect()
-				SSHClient.From("/var/xapi/state.db", tmpFile)
-				SSHClient.Close()
+				Try
+					SSHClient.Connect()
+					SSHClient.From("/var/xapi/state.db", tmpFile)
+				Catch
+					Try
+						Kill(tmpFile)
+					Catch
+					End Try
+					Throw
+				Finally
+					SSHClient.Close()
+				End Try
 
 				Dim saveDlg As New SaveFileDialog()
 				' Download and both uploads share this setting for the dialog's starting folder
@@ -103,16 +113,19 @@ Public Class SSHTool
 				saveDlg.FilterIndex = 2
 				saveDlg.OverwritePrompt = True
 				saveDlg.RestoreDirectory = True
-				If saveDlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-					' The path is stored before copying, so it is kept even if the copy fails.
-					XenDataTool.GlobalSettingSet("LastSavedStateDB", saveDlg.FileName)
-					FileCopy(tmpFile, saveDlg.FileName)
-				End If
-				' The downloaded temp copy is deleted whether or not the user saved it. Delete
-				' errors are ignored.
 				Try
-					Kill(tmpFile)
-				Catch ex As Exception
+					If saveDlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+						' The path is stored before copying, so it is kept even if the copy fails.
+						XenDataTool.GlobalSettingSet("LastSavedStateDB", saveDlg.FileName)
+						FileCopy(tmpFile, saveDlg.FileName)
+					End If
+				Finally
+					' The downloaded temp copy is deleted whether or not the user saved it. Delete
+					' errors are ignored.
+					Try
+						Kill(tmpFile)
+					Catch ex As Exception
+					End Try
 				End Try
 
 				saveDlg.Dispose()
@@ -151,11 +164,14 @@ Public Class SSHTool
 					LastRestoreResponse = "Es ist ein unbekannter Fehler aufgetreten!"
 					Dim SSHClient As Scp = New Scp(server.ServerName, server.ServerUserName)
 					SSHClient.Password = server.ServerPassword
-					SSHClient.Connect()
-					' Both upload methods use this fixed remote path, so a second upload
-					' overwrites it.
-					SSHClient.To(openDlg.FileName, "/home/statedb_backup.tmp")
-					SSHClient.Close()
+					Try
+						SSHClient.Connect()
+						' Both upload methods use this fixed remote path, so a second upload
+						' overwrites it.
+						SSHClient.To(openDlg.FileName, "/home/statedb_backup.tmp")
+					Finally
+						SSHClient.Close()
+					End Try
 
 					Dim SSHClientCMD As SshExec = New SshExec(server.ServerName, server.ServerUserName)
 					SSHClientCMD.Password = server.ServerPassword
@@ -171,14 +187,18 @@ Public Class SSHTool
 						If response.Contains("with restored database") Then
 							UploadStateDB = True
 						End If
-						' The temp file is removed whether or not the restore succeeded, but only
-						' if no earlier command threw.
+						' The temp file is removed whether or not the restore succeeded.
 						response = Trim(SSHClientCMD.RunCommand("/bin/rm /home/statedb_backup.tmp"))
 
 						SSHClientCMD.Close()
 					Catch ex As Exception
 						LastRestoreResponse = ex.Message
+						Try
+							SSHClientCMD.RunCommand("/bin/rm /home/statedb_backup.tmp")
+						Catch
+						End Try
 					Finally
+						SSHClientCMD.Close()
 					End Try
 				End If
 
@@ -225,9 +245,12 @@ Public Class SSHTool
 					LastRestoreResponse = "Es ist ein unbekannter Fehler aufgetreten!"
 					Dim SSHClient As Scp = New Scp(server.ServerName, server.ServerUserName)
 					SSHClient.Password = server.ServerPassword
-					SSHClient.Connect()
-					SSHClient.To(openDlg.FileName, "/home/statedb_backup.tmp")
-					SSHClient.Close()
+					Try
+						SSHClient.Connect()
+						SSHClient.To(openDlg.FileName, "/home/statedb_backup.tmp")
+					Finally
+						SSHClient.Close()
+					End Try
 
 					Dim SSHClientCMD As SshExec = New SshExec(server.ServerName, server.ServerUserName)
 					SSHClientCMD.Password = server.ServerPassword
@@ -235,22 +258,32 @@ Public Class SSHTool
 					Try
 						SSHClientCMD.Connect()
 						' The database file is copied only between stopping and starting xapi. The
-						' stop and copy outputs are overwritten and never checked.
+						' stop output is never checked; the copy echoes a marker only when cp succeeds.
 						response = Trim(SSHClientCMD.RunCommand("/etc/init.d/xapi stop"))
-						response = Trim(SSHClientCMD.RunCommand("cp /home/statedb_backup.tmp /var/xapi/state.db"))
+						response = Trim(SSHClientCMD.RunCommand("cp /home/statedb_backup.tmp /var/xapi/state.db && echo copied"))
+						Dim copied As Boolean = response.Contains("copied")
 						response = Trim(SSHClientCMD.RunCommand("/etc/init.d/xapi start"))
 						LastRestoreResponse = response
-						' Success depends on this exact text from the xapi start output. Any other
-						' output leaves the result False, with that output kept in
+						' Success needs the copy marker and this exact text from the xapi start
+						' output. Any other output leaves the result False, with that output kept in
 						' LastRestoreResponse.
-						If response.Contains("Starting xapi: OK[  OK  ]") Then
+						If copied AndAlso response.Contains("Starting xapi: OK[  OK  ]") Then
 							UploadStateDB_Force = True
 						End If
 						response = Trim(SSHClientCMD.RunCommand("/bin/rm /home/statedb_backup.tmp"))
 						SSHClientCMD.Close()
 					Catch ex As Exception
 						LastRestoreResponse = ex.Message
+						Try
+							SSHClientCMD.RunCommand("/etc/init.d/xapi start")
+						Catch
+						End Try
+						Try
+							SSHClientCMD.RunCommand("/bin/rm /home/statedb_backup.tmp")
+						Catch
+						End Try
 					Finally
+						SSHClientCMD.Close()
 					End Try
 				End If
 
