@@ -37,7 +37,7 @@ Public Class SplittedParametersHelper
             For i As Integer = 0 To _Splitted.Length - 1
                 ' The first matching entry wins, unlike the job loader, where the last one does.
                 If _Splitted(i).StartsWith(Key + "=") Then
-                    Return Split(_Splitted(i), "=", -1, CompareMethod.Text)(1)
+                    Return Split(_Splitted(i), "=", 2, CompareMethod.Text)(1)
                 End If
             Next
             Return _ReturnValue
