@@ -59,8 +59,8 @@ Public Class XENBackupServiceController
 #Region "Timermanagement"
     ''' <summary>Starts the Timer for automatic Refresh of Service Status. the Timer gets refreshed with a rate of 5 seconds.</summary>
     Friend Sub StartTimer()
-        ' Elapsed runs on a thread-pool thread, so CheckStatus and the events it raises run off
-        ' the UI thread.
+        ' Elapsed runs on a thread-pool thread; it hands CheckStatus to the tree's UI thread once
+        ' the node belongs to a tree.
         Timer = New Timers.Timer(5000)
         Timer.Start()
 
@@ -70,7 +70,7 @@ Public Class XENBackupServiceController
 
     Private Sub CheckStatus()
 
-        Dim objController As ServiceController
+        Dim objController As ServiceController = Nothing
 
         ' -1 is no ServiceControllerStatus value, so the first successful read always counts as a
         ' change and sets the icon.
@@ -107,6 +107,7 @@ Public Class XENBackupServiceController
         Catch eeeee As Exception
             _RootNode.Image = My.Resources.gear_error
         Finally
+            If objController IsNot Nothing Then objController.Dispose()
             ' After a failure CurrentStatus is still -1, so LastStatus goes back to -1 and the
             ' next successful read redraws the icon.
             If Not LastStatus = CurrentStatus Then
@@ -130,7 +131,12 @@ Public Class XENBackupServiceController
 #Region "Eventhandlings"
     ''' <summary>This is the Timer Event that gets thrown, when the Timer is expired</summary>
     Private Sub Timer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles Timer.Elapsed
-        CheckStatus()
+        Dim Tree As Windows.Forms.Control = _RootNode.TreeControl
+        If Tree IsNot Nothing AndAlso Tree.InvokeRequired Then
+            Tree.BeginInvoke(New Windows.Forms.MethodInvoker(AddressOf CheckStatus))
+        Else
+            CheckStatus()
+        End If
     End Sub
 
     Private Sub _RootNode_NodeMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _RootNode.NodeMouseDown
@@ -155,6 +161,7 @@ Public Class XENBackupServiceController
                 mnu_ServiceStart.Enabled = False
                 mnu_ServiceStop.Enabled = False
             End Try
+            Service.Dispose()
 
             mnu_Service.Popup(Windows.Forms.Cursor.Position)
 
@@ -188,8 +195,9 @@ Public Class XENBackupServiceController
             ' timer tick.
             Service.Start()
         Catch ex As Exception
-
+            Windows.Forms.MessageBox.Show(ex.Message, ServiceName, Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
         End Try
+        Service.Dispose()
         ' The Catch takes every exception, so the cursor is always reset.
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
     End Sub
@@ -200,8 +208,9 @@ Public Class XENBackupServiceController
         Try
             Service.Stop()
         Catch ex As Exception
-
+            Windows.Forms.MessageBox.Show(ex.Message, ServiceName, Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
         End Try
+        Service.Dispose()
         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
     End Sub
 #End Region

@@ -13,6 +13,8 @@ Namespace System.ServiceProcess
     End Enum
 
     Public Class ServiceController
+        Inherits ComponentModel.Component
+
         Private Shared ReadOnly LockFile As String = If(Environment.GetEnvironmentVariable("XENBACKUP_SERVICE_LOCK"), "/tmp/XenBackup.lock")
         Private ReadOnly Name, Machine As String
 
