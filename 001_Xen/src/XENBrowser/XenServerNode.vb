@@ -200,14 +200,15 @@ Public Class XenServerNode : Inherits Node
     ''' becomes the display name.
     ''' </summary>
     Public Sub UpdateServerNode(ByRef Node As XenServerNode)
+        Dim Command As SQLite.SQLiteCommand = Nothing
+        Dim Reader As SQLite.SQLiteDataReader = Nothing
         Try
             ' The "?" placeholder is positional, so the parameter name below does not have to
             ' match a column.
-            Dim Command As New SQLite.SQLiteCommand("SELECT * FROM SERVERS WHERE ID=?", XenDataTool.Connection)
+            Command = New SQLite.SQLiteCommand("SELECT * FROM SERVERS WHERE ID=?", XenDataTool.Connection)
             Command.Parameters.Add("ServerID", DbType.Int32).Value = Node.ID
             ' Opens the shared connection only when needed and leaves it open afterwards.
             If Not XenDataTool.Connection.State = ConnectionState.Open Then XenDataTool.Connection.Open()
-            Dim Reader As SQLite.SQLiteDataReader
             Reader = Command.ExecuteReader
             If Reader.HasRows Then
                 Do While Reader.Read
@@ -225,6 +226,8 @@ Public Class XenServerNode : Inherits Node
         Catch ex As Exception
 
         Finally
+            If Not Reader Is Nothing Then Reader.Close()
+            If Not Command Is Nothing Then Command.Dispose()
 
         End Try
     End Sub
@@ -268,6 +271,7 @@ Public Class XenServerNode : Inherits Node
             Else
                 Dim tPool As Pool
                 tPool = XenAPI.Pool.get_record(Session, XenEvent.opaqueRef)
+                tPool.opaque_ref = XenEvent.opaqueRef
                 Dim ChangedNode As XenPoolNode
                 ChangedNode = Browser.GetPoolNode(XenEvent.opaqueRef)
                 If Not ChangedNode Is Nothing Then
