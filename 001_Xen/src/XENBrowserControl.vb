@@ -1033,7 +1033,7 @@ Public Class XENBrowserControl
                         End If
                     Next
 
-                    If OpaqueRefStorages.Count >= 0 Then
+                    If OpaqueRefStorages.Count > 0 Then
                         Select Case MessageBox.Show("Sollen die zugeordneten virtuellen Festplatten (" & OpaqueRefStorages.Count & ") der Maschine ebenfalls gelöscht werden?", CaptionText, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2)
                             Case Windows.Forms.DialogResult.Yes
                                 DeleteDisks = True
@@ -1328,8 +1328,9 @@ Public Class XENBrowserControl
     ''' <summary>
     ''' Rebuilds the host, pool and VM nodes below a server connection. In refresh mode the pool
     ''' node is rebuilt, because after the first load the pool's hosts and VMs sit under the pool
-    ''' node and not under the hidden master. Any exception is swallowed and the result stays False.
-    ''' The Finally block still expands the master, resumes layout and restores the merged state.
+    ''' node and not under the hidden master. Any exception is shown to the user and the result
+    ''' stays False. The Finally block still expands the master, resumes layout and restores the
+    ''' merged state.
     ''' </summary>
     Private Function GetHosts(ByVal Master As XENBrowser.XenServerNode, ByVal RefreshMode As Boolean) As Object
         'Neue Variante mit Merger!
@@ -1455,7 +1456,7 @@ Public Class XENBrowserControl
                         Continue For
                     End If
 
-                    If Not Me.Text = HostInfo.name_label Then
+                    If Not Master.Text = HostInfo.name_label Then
                         If Master.Server.ID > 0 Then
                             MainApp.XenDataTool.SetServerDisplayName(Master.Server.ID, HostInfo.name_label)
                         End If
@@ -1482,6 +1483,7 @@ Public Class XENBrowserControl
             Result = True
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, Master.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
 
             Master.Expand()
