@@ -159,12 +159,15 @@ Public Class ServerTreeTests
     End Sub
 
     <Fact>
-    Public Sub MoveVDIRefusesARunningVM()
-        Dim Ref As String = VMRef("web01"), Vdi = XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, Ref)(0))
+    Public Sub MoveVDIRefusesARunningOrSuspendedVM()
+        Dim Ref As String = VMRef("web01"), Vdi = XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, Ref)(0)), Count As Integer = VDIs().Count()
         Dim Move As New XENMoveVDI(Session) With {.VM = New XenAPI.XenRef(Of XenAPI.VM)(Ref), .VDIRef = Vdi,
                                                   .TargetSR = XenAPI.SR.get_all_records(Session).Single(Function(s) s.Value.name_label = "NFS storage")}
         Assert.False(Move.Move())
+        XenAPI.VM.suspend(Session, Ref)
+        Assert.False(Move.Move())
         Assert.Contains(Vdi.opaque_ref, VDIs())
+        Assert.Equal(Count, VDIs().Count()) ' no copy left behind
     End Sub
 
     <Fact>

@@ -105,9 +105,9 @@ Public Class XENMoveVDI
 #End Region
 
     ''' <summary>
-    ''' Returns False on a running machine, too little space, task failure, cancel or any exception,
-    ''' because both Try blocks catch everything. Returns True only after the new disk is attached
-    ''' and tagged.
+    ''' Returns False on a machine that is not halted, too little space, task failure, cancel or any
+    ''' exception, because both Try blocks catch everything. Returns True only after the new disk is
+    ''' attached and tagged.
     ''' </summary>
     Public Function Move()
         Dim _success As Boolean = False
@@ -129,12 +129,12 @@ Public Class XENMoveVDI
 
             ' Only Move has this check. Move destroys the source disk and reattaches a new one, so
             ' it must not run under a live machine.
-            If _VM.power_state = vm_power_state.Running Then
+            If _VM.power_state <> vm_power_state.Halted Then
                 Logging.LogEvent(Logging.enLogState.enLogState_Error, _
                 "Move VDI", _
                 0, _
                 "Move Virtual Disc - failed", _
-                "Machine is running!" + vbCrLf + "Machine: " + _VM.name_label, _
+                "Machine is not halted!" + vbCrLf + "Machine: " + _VM.name_label, _
                 0)
                 Return False
             End If
@@ -166,7 +166,7 @@ Public Class XENMoveVDI
             ' reproduced after the old disk is gone.
             Dim _vbds As List(Of XenRef(Of XenAPI.VBD)) = XenAPI.VDI.get_VBDs(Me.Session, Me.VDIRef)
 
-            Dim _task As XenRef(Of Task)
+            Dim _task As XenRef(Of Task) = Nothing
             Dim _this_task As Task
 
             ' The form exists only when ShowProgress is set. Every later use of _progress is
@@ -344,11 +344,14 @@ Public Class XENMoveVDI
                     XenAPI.VDI.add_tags(Me.Session, _newvdi, "Moved from " + _SRSource.name_label + " to " + Me.TargetSR.Value.name_label)
                 End If
 
-                ' Reached after success, failure or cancel. An exception earlier in the block
-                ' skips it.
-                Task.destroy(Me.Session, _task)
-
             Catch e As Exception
+                _success = False
+                Logging.LogEvent(Logging.enLogState.enLogState_Error, _
+                                "Move VDI", _
+                                0, _
+                                "Move Virtual Disc - failed", _
+                                e.Message, _
+                                0)
             Finally
                 ' Closes the form on every exit path, including exceptions and cancel.
                 If Me.ShowProgress Then
@@ -363,10 +366,19 @@ Public Class XENMoveVDI
 
                     End If
                 End If
+                ' The task record is destroyed on every exit path once it exists.
+                If _task IsNot Nothing Then
+                    Task.destroy(Me.Session, _task)
+                End If
             End Try
 
         Catch e As Exception
-
+            Logging.LogEvent(Logging.enLogState.enLogState_Error, _
+                            "Move VDI", _
+                            0, _
+                            "Move Virtual Disc - failed", _
+                            e.Message, _
+                            0)
         Finally
             ' Logged in the outer Finally. The early returns leave _success False, so they never
             ' log here.
@@ -430,7 +442,7 @@ Public Class XENMoveVDI
             End If
 
 
-            Dim _task As XenRef(Of Task)
+            Dim _task As XenRef(Of Task) = Nothing
             Dim _this_task As Task
 
             If Me.ShowProgress Then
@@ -552,11 +564,13 @@ Public Class XENMoveVDI
 
                 End If
 
-                ' Reached after success, failure or cancel. An exception earlier in the block
-                ' skips it.
-                Task.destroy(Me.Session, _task)
-
             Catch e As Exception
+                Logging.LogEvent(Logging.enLogState.enLogState_Error, _
+                                "Copy VDI", _
+                                0, _
+                                "Copy Virtual Disc - failed", _
+                                e.Message, _
+                                0)
             Finally
                 ' Closes the form on every exit path, including exceptions and cancel.
                 If Me.ShowProgress Then
@@ -571,10 +585,19 @@ Public Class XENMoveVDI
 
                     End If
                 End If
+                ' The task record is destroyed on every exit path once it exists.
+                If _task IsNot Nothing Then
+                    Task.destroy(Me.Session, _task)
+                End If
             End Try
 
         Catch e As Exception
-
+            Logging.LogEvent(Logging.enLogState.enLogState_Error, _
+                            "Copy VDI", _
+                            0, _
+                            "Copy Virtual Disc - failed", _
+                            e.Message, _
+                            0)
         Finally
             If _success = True Then
                 Logging.LogEvent(Logging.enLogState.enLogState_Info, _
