@@ -63,7 +63,8 @@ Namespace Xen.Backup
             Dim tsize As Long = TotalSize
             Dim csize As Long = CurrentSize
 
-            Dim bytesec As Long = CLng(csize / Dauer.TotalSeconds)
+            Dim bytesec As Long = 0
+            If Dauer.TotalSeconds > 0 Then bytesec = CLng(csize / Dauer.TotalSeconds)
             If bytesec > 0 Then
                 Dim berechnungssekunden As Double = (tsize - csize) / bytesec
                 If berechnungssekunden > 0 Then
