@@ -10,7 +10,7 @@ Namespace Xen.Backup
             Dim FBD As FolderBrowserDialog = New FolderBrowserDialog
 
             With FBD
-                .RootFolder = Environment.SpecialFolder.CommonProgramFiles
+                .RootFolder = Environment.SpecialFolder.MyComputer
                 .SelectedPath = SelectedPath
                 .ShowNewFolderButton = False
                 .Description = "Use the tree below to select a folder:"
