@@ -33,13 +33,13 @@ Public Class DisplayTool
     End Property
 
     ''' <summary>
-    ''' Path characters only are replaced; directory separators and the drive colon are not in that
-    ''' set and stay in the name.
+    ''' Every character that is invalid in a file name, including directory separators and the
+    ''' drive colon, becomes an underscore, so the result is a single folder name.
     ''' </summary>
     Public Shared ReadOnly Property MakeValidFolderName(ByVal Name As String) As String
         Get
             Dim NewName As String = Name
-            For Each BadChar As Char In System.IO.Path.GetInvalidPathChars()
+            For Each BadChar As Char In System.IO.Path.GetInvalidFileNameChars()
                 NewName = NewName.Replace(BadChar.ToString(), "_")
             Next
             Return NewName
@@ -187,6 +187,7 @@ Public Class DisplayTool
        ByVal LoadedBytes As Long) As String
         ' Example: 10 MB loaded in 4 seconds gives 2621440 bytes per second, shown as "2.50
         ' MB/sec". The quotient is rounded to a whole number of bytes.
+        If TSpan.TotalSeconds <= 0 Then Return ConvertBytes(0) + "/sec"
         Dim iByte As Long = LoadedBytes / TSpan.TotalSeconds
         Return ConvertBytes(iByte) + "/sec"
     End Function
