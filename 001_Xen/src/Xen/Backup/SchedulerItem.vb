@@ -384,11 +384,11 @@ Public Class SchedulerItem
         Me._BackupType = f.BackupType
         Select Case Me._BackupType
           Case eXenBackupType.BACKUPTYPE_XVA, eXenBackupType.BACKUPTYPE_XVM
-            ' Name resolution runs on a background thread and this method does not wait for it, so
-            ' the name may arrive after the plan has been saved.
+            ' Name resolution runs here on the calling thread, so the name and machine ID are known
+            ' before the plan is saved.
             If (m_VirtuellMachineName = String.Empty) Then
               If (m_UUID <> String.Empty) Then
-                TryResolveMachine(Me.ServerID, Me.m_UUID)
+                BGTryResolveMachine(New Object() {Me.ServerID, Me.m_UUID})
               End If
             Else
               If (f.cboMaschine.SelectedItem IsNot Nothing) Then
@@ -483,7 +483,8 @@ Public Class SchedulerItem
   End Sub
 
   ''' <summary>
-  ''' Runs off the UI thread and writes the name and machine ID fields directly. It uses
+  ''' Runs off the UI thread when started by TryResolveMachine, and on the calling thread from
+  ''' EditTask. It writes the name and machine ID fields directly. It uses
   ''' MainApp.XenDataTool rather than this item's DataTool, and all errors are swallowed. A known
   ''' machine only gets its stored name; an unknown one is looked up on the host by UUID and stored.
   ''' </summary>
@@ -499,16 +500,19 @@ Public Class SchedulerItem
           Dim vmid As Integer = CInt(MainApp.XenDataTool.GetVMDByUIID(VMUUID, 0))
           If (vmid = 0) Then
             Dim sess = Server.NewSession()
-            Dim vmRef As XenAPI.XenRef(Of XenAPI.VM) = XenAPI.VM.get_by_uuid(sess, VMUUID)
-            Dim Name As String = XenAPI.VM.get_name_label(sess, vmRef.opaque_ref)
-            If (Name <> String.Empty) Then
-              Dim vmid_new As Integer = MainApp.XenDataTool.SaveVirtualMachine(serverid, VMUUID, Name)
-              If (vmid_new <> 0) Then
-                m_VirtuellMachineName = Name
-                m_VirtualMachineID = vmid_new
+            Try
+              Dim vmRef As XenAPI.XenRef(Of XenAPI.VM) = XenAPI.VM.get_by_uuid(sess, VMUUID)
+              Dim Name As String = XenAPI.VM.get_name_label(sess, vmRef.opaque_ref)
+              If (Name <> String.Empty) Then
+                Dim vmid_new As Integer = MainApp.XenDataTool.SaveVirtualMachine(serverid, VMUUID, Name)
+                If (vmid_new <> 0) Then
+                  m_VirtuellMachineName = Name
+                  m_VirtualMachineID = vmid_new
+                End If
               End If
-            End If
-            sess.logout()
+            Finally
+              sess.logout()
+            End Try
             sess = Nothing
           Else
             Dim vmName As String = MainApp.XenDataTool.GetVMNamebyMachineID(vmid)
@@ -542,6 +546,7 @@ Public Class SchedulerItem
           cmd.CommandText = "SELECT last_insert_rowid();"
           m_VirtualMachineID = CInt(cmd.ExecuteScalar)
         End If
+        cmd.Dispose()
       End If
     Catch ex As Exception
       ' On error the machine ID keeps its previous value.
