@@ -23,7 +23,7 @@ Public Class XENTools
             XMLString += "<value>"
             Select Case True
                 Case TypeOf Arg Is String
-                    XMLString += "<string>" & Arg.ToString & "</string>"
+                    XMLString += "<string>" & System.Security.SecurityElement.Escape(Arg.ToString) & "</string>"
                 Case Else
                     'Do Nothing
             End Select
@@ -90,6 +90,8 @@ Public Class XENTools
             Result = ResultBuffer
             Return True
         Catch ex As Exception
+            If BinReader IsNot Nothing Then BinReader.Close()
+            If XENResponse IsNot Nothing Then XENResponse.Close()
         End Try
         Result = String.Empty
         Return False
@@ -116,6 +118,7 @@ Public Class XENTools
                             Return New Xen_XMLRPCResponse(MethodCall)
                         End If
                     Catch UhOh As Exception
+                        MessageBox.Show(UhOh.Message, "SendToXen", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     Finally
                         ' Runs even after the Return above, so the session is closed on success,
                         ' failure and exception alike.
