@@ -14,10 +14,11 @@ Namespace Xen.Backup
         ''' Determines whether a file exists on the ZIP file. If the file exists, true is returned. In addition, the FileIndex will be filled with the current file index
         ''' </summary>
         Public Shared Function FileExists(ByVal ZipFileName As String, ByVal ArchivePath As String, ByRef FileIndex As Integer) As Boolean
-            Dim zip As New ZipFile(ArchivePath)
-            ' The lookup ignores case; FindEntry returns -1 when the entry is not present.
-            FileIndex = zip.FindEntry(ZipFileName, True)
-            Return FileIndex > -1
+            Using zip As New ZipFile(ArchivePath)
+                ' The lookup ignores case; FindEntry returns -1 when the entry is not present.
+                FileIndex = zip.FindEntry(ZipFileName, True)
+                Return FileIndex > -1
+            End Using
         End Function
 
         ''' <summary>
@@ -26,29 +27,31 @@ Namespace Xen.Backup
         Public Shared Function GetFileAsString(ByVal FileIndex As Integer, ByVal ArchivePath As String) As String
             Dim Result As String = String.Empty
 
-            Dim zip As New ZipFile(ArchivePath)
-            Dim zipe As ZipEntry = zip.EntryByIndex(FileIndex)
+            Using zip As New ZipFile(ArchivePath)
+                Dim zipe As ZipEntry = zip.EntryByIndex(FileIndex)
 
-            ' Fetch the stream of the file
-            Dim zipinp As Stream = zip.GetInputStream(zipe)
+                ' Fetch the stream of the file
+                Using zipinp As Stream = zip.GetInputStream(zipe)
 
-            Dim check As Integer
-            ' VB array bounds are inclusive, so the buffer holds 32769 bytes.
-            Dim meta(32768) As Byte
-            check = 0
+                    Dim check As Integer
+                    ' VB array bounds are inclusive, so the buffer holds 32769 bytes.
+                    Dim meta(32768) As Byte
+                    check = 0
 
-            ' Read the file as byte stream
-            Do
-                ' Read 32k bytes
-                check = zipinp.Read(meta, 0, meta.Length)
+                    ' Read the file as byte stream
+                    Do
+                        ' Read 32k bytes
+                        check = zipinp.Read(meta, 0, meta.Length)
 
-                ' Read returns 0 only at the end of the entry.
-                If check = 0 Then Exit Do
+                        ' Read returns 0 only at the end of the entry.
+                        If check = 0 Then Exit Do
 
-                ' Chunks are appended in read order; an empty entry yields String.Empty.
-                Result &= BinaryTool.GetStringFromBytes(meta, 0, check)
+                        ' Chunks are appended in read order; an empty entry yields String.Empty.
+                        Result &= BinaryTool.GetStringFromBytes(meta, 0, check)
 
-            Loop
+                    Loop
+                End Using
+            End Using
 
             Return Result
         End Function
