@@ -48,11 +48,12 @@ Namespace Xen.Backup
         End Function
 
         Public Function GetPrevBackupDate() As DateTime
-            If bWasCalculated = False Then
-                'Berechnung noch nicht durchgeführt
-                Calculate(True)
-            End If
-            Return m_NextBackupDate
+            'Rückwärtsberechnung durchführen, danach Vorwärtsberechnung wiederherstellen
+            Dim prevDate As DateTime
+            Calculate(True)
+            prevDate = m_NextBackupDate
+            Calculate(False)
+            Return prevDate
         End Function
 
 
@@ -77,10 +78,11 @@ Namespace Xen.Backup
                         m_NextBackupDate = DateSerial(m_LastBackupDate.Year, m_LastBackupDate.Month, m_LastBackupDate.Day)
                         'Wenn NextBackupDate kleiner als Startdatum oder kleiner als Nowdatum erhöhen
                         Do Until (m_NextBackupDate >= m_Startdatum) And (m_NextBackupDate >= Now)
-                            m_NextBackupDate = DateValue(CStr(m_NextBackupDate)).AddDays(days)
+                            m_NextBackupDate = DateValue(CStr(m_NextBackupDate)).AddDays(Math.Max(1, Math.Abs(days)))
                             m_NextBackupDate = m_NextBackupDate.AddHours(m_Startdatum.Hour)
                             m_NextBackupDate = m_NextBackupDate.AddMinutes(m_Startdatum.Minute)
                         Loop
+                        If Backwards Then m_NextBackupDate = m_NextBackupDate.AddDays(-Math.Max(1, Math.Abs(days)))
                     Else
                         m_NextBackupDate = m_Startdatum
                     End If
@@ -108,7 +110,7 @@ Namespace Xen.Backup
                         m_NextBackupDate = m_NextBackupDate.AddMinutes(m_Startdatum.Minute)
 
                         'Datum setzen
-                        tmpdate = DateSerial(m_NextBackupDate.Year, m_NextBackupDate.Month, DayOfMonthtoRun)
+                        tmpdate = DateSerial(m_NextBackupDate.Year, m_NextBackupDate.Month, Math.Min(DayOfMonthtoRun, DateTime.DaysInMonth(m_NextBackupDate.Year, m_NextBackupDate.Month)))
                         tmpdate = tmpdate.AddHours(m_Startdatum.Hour)
                         tmpdate = tmpdate.AddMinutes(m_Startdatum.Minute)
 
@@ -122,7 +124,7 @@ Namespace Xen.Backup
 
                         End If
                         'Backupstarttag im ermittelten Monat setzen
-                        m_NextBackupDate = DateSerial(m_NextBackupDate.Year, m_NextBackupDate.Month, DayOfMonthtoRun)
+                        m_NextBackupDate = DateSerial(m_NextBackupDate.Year, m_NextBackupDate.Month, Math.Min(DayOfMonthtoRun, DateTime.DaysInMonth(m_NextBackupDate.Year, m_NextBackupDate.Month)))
 
                         'Uhrzeit überschreiben
                         Dim tmp = New DateTime(m_NextBackupDate.Year, m_NextBackupDate.Month, m_NextBackupDate.Day, m_Startdatum.Hour, m_Startdatum.Minute, 0)
@@ -147,10 +149,10 @@ Namespace Xen.Backup
                         If Backwards Then Aggregat *= -1
 
                         'Backup bereits einmal gelaufen, Kalenderwochen beachten
-                        m_NextBackupDate = GetNextWeekDate(Anzahl, WeeklyBits, m_Startdatum)
+                        m_NextBackupDate = GetNextWeekDate(Aggregat, WeeklyBits, m_Startdatum)
                         Dim tmp As Integer = DateDiff("h", m_LastBackupDate, m_NextBackupDate)
                         If tmp < 3 Then
-                            m_NextBackupDate = GetNextWeekDate(Anzahl + 1, WeeklyBits, m_Startdatum)
+                            m_NextBackupDate = GetNextWeekDate(If(Backwards, Aggregat - 1, Aggregat + 1), WeeklyBits, m_Startdatum)
                         End If
                     End If
 
@@ -164,9 +166,9 @@ Namespace Xen.Backup
 
             Dim counter As Integer = 0
             If WeeklyBits <> 0 Then
-                Do Until (RelativDatum.Ticks > Now.Ticks) And (counter > 0)
+                Do Until (If(SkipCount < 0, RelativDatum.Ticks < Now.Ticks, RelativDatum.Ticks > Now.Ticks)) And (counter > 0)
 
-                    Do While i < SkipCount
+                    Do While i < Math.Max(1, Math.Abs(SkipCount))
 
                         counter += 1
                         bFound = True
