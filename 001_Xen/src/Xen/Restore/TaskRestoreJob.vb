@@ -49,13 +49,13 @@ Namespace Xen.Restore
                     ' entries. Keys match case-sensitively, and a repeated key overwrites the
                     ' earlier value.
                     If Splitted(i).StartsWith("TARGET_SR=") Then
-                        Target_SR = Split(Splitted(i), "=", -1, CompareMethod.Text)(1)
+                        Target_SR = Split(Splitted(i), "=", 2, CompareMethod.Text)(1)
                     End If
                     If Splitted(i).StartsWith("TARGET_SR_UUID=") Then
                         Target_SR_UUID = Split(Splitted(i), "=", -1, CompareMethod.Text)(1)
                     End If
                     If Splitted(i).StartsWith("NAME=") Then
-                        NewName = Split(Splitted(i), "=", -1, CompareMethod.Text)(1)
+                        NewName = Split(Splitted(i), "=", 2, CompareMethod.Text)(1)
                     End If
                     If Splitted(i).StartsWith("POWERON=") Then
                         ' Only the exact value "1" turns the flag on; any other value leaves it
@@ -69,7 +69,7 @@ Namespace Xen.Restore
                         TargetImportHost = Split(Splitted(i), "=", -1, CompareMethod.Text)(1)
                     End If
                     If Splitted(i).StartsWith("DESC=") Then
-                        Description = Split(Splitted(i), "=", -1, CompareMethod.Text)(1)
+                        Description = Split(Splitted(i), "=", 2, CompareMethod.Text)(1)
                     End If
                 Next
             End If
