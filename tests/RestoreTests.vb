@@ -112,4 +112,44 @@ Public Class RestoreTests
         Assert.NotEmpty(Errors())
         Assert.Empty(XenAPI.VM.get_all_records(Login().Session).Values.Where(Function(v) v.name_label = "abgelehnt"))
     End Sub
+
+    ' A stored value that contains "=" is kept whole.
+    <Fact>
+    Public Sub DescriptionWithAnEqualsSignIsKeptWhole()
+        Dim JobID As Integer = PlanImport(Backup("test01"), "NAME=zurück02||DESC=Stand = vor Update||POWERON=0||")
+        Assert.Equal(CInt(DataTool.eJobStatus.Abgeschlossen), CInt(RunRestore(JobID, True)("JobStatus")))
+        Dim VM = XenAPI.VM.get_all_records(Login().Session).Values.Single(Function(v) v.name_label = "zurück02")
+        Assert.Equal("Stand = vor Update", VM.name_description)
+    End Sub
+
+    ' The upload target cannot be reached (nothing listens on port 1): the job ends failed, also after the importer's last event.
+    <Fact>
+    Public Sub UnreachableUploadTargetFails()
+        Dim JobID As Integer = PlanImport(Backup("test01"), "IMPORTHOST=127.0.0.1:1||NAME=unerreichbar||POWERON=0||")
+        RunRestore(JobID, True)
+        ' The service logs one of these once it has handled the importer's JobCompleted.
+        For i As Integer = 1 To 100
+            If Data.GetDataRow("SELECT * FROM SchedulerLog WHERE Subject IN ('Restore fehlerhaft.', 'Auftrag abgeschlossen.')") IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.Equal(CInt(DataTool.eJobStatus.Fehlerhaft), CInt(Data.GetDataRow("SELECT * FROM Jobs WHERE ID=" & JobID)("JobStatus")))
+        Assert.NotEmpty(Errors())
+        Assert.Empty(XenAPI.VM.get_all_records(Login().Session).Values.Where(Function(v) v.name_label = "unerreichbar"))
+    End Sub
+
+    ' The program's task grid: a planned import whose job ID equals a plan's ID keeps its own row, and refreshes add no rows.
+    <Fact>
+    Public Sub TaskGridShowsAnImportBesideThePlanWithItsID()
+        Dim PlanID As Integer = DataToolTests.Insert(Data, "Scheduler", "DisplayName", "Plan eins", "ServerID", ServerID, "UUID", "", "Enabled", 1, "StartDatum", Now, "ScheduleType", 0, "Pattern", "1")
+        Assert.Equal(PlanID, PlanImport("web01.xva", "NAME=web01||"))
+        Dim Grid As New DevComponents.DotNetBar.Controls.DataGridViewX With {.AllowUserToAddRows = False}
+        For Each Name As String In {"IMG", "ACTIVE", "Bezeichnung", "Server", "Type", "TASKID", "RUNNING", "Intervall", "LastBackup", "NextBackup"}
+            Grid.Columns.Add(Name, Name)
+        Next
+        Dim Updater As New TaskGridUpdater(Grid)
+        For i As Integer = 1 To 3
+            GetType(TaskGridUpdater).GetMethod("ThreadSafeRefreshGrid", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Updater, Nothing)
+        Next
+        Assert.Equal({"Import als 'web01'", "Plan eins"}, Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("Bezeichnung").Value)).OrderBy(Function(t) t))
+    End Sub
 End Class

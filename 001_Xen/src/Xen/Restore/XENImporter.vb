@@ -395,17 +395,20 @@ Namespace Xen.Restore
 						MainApp.MainForm.Invoke(DlgUpdateMDI, New Object() {Progress})
 					Else
 						Progress.Owner = MainApp.MainForm
+						Progress.Show()
 					End If
 				End If
 
 				'Lege Taskhandle an
 				ImportTaskRef = XenAPI.Task.create(Server.Session, "Import", "Import von '" & _OVAFile.VM.name_label & "' als '" & VM_NewDescription & "'")
 				_CurrentXENTaskID = ImportTaskRef.opaque_ref
+				Dim Request As IO.Stream = Nothing
+				Dim ImportStream As IO.Stream = Nothing
 				Try
 					Me.XenListener = New XenEventListener(m_Server.ID)
 					'Verbindung aufbauen
 					Dim SourceURL As String = String.Empty
-					Select Case New IO.FileInfo(ImportFileName).Extension.ToLower()
+					Select Case If(ImportFileName.ToLower().EndsWith(".meta.zip"), ".meta.zip", New IO.FileInfo(ImportFileName).Extension.ToLower())
 						' Metadata files go to the metadata handler, with no storage repository or
 						' task id appended.
 						Case ".meta", ".meta.zip"
@@ -429,8 +432,6 @@ Namespace Xen.Restore
 							End If
 					End Select
 					'进行传输
-					Dim Request As IO.Stream = Nothing
-					Dim ImportStream As IO.Stream = Nothing
 					Select Case ImportType
 						Case XenImportType.Tar_Uncompressed
 							Dim Proxy As System.Net.WebProxy = Nothing
@@ -450,7 +451,12 @@ Namespace Xen.Restore
 						Case Else
 							' Images of unknown type are sent through the system default proxy.
 							' Tar and zip images are sent with no proxy.
-							Dim Proxy As System.Net.WebProxy = CType(System.Net.WebRequest.DefaultWebProxy, System.Net.WebProxy)
+							Dim DefaultProxy As System.Net.IWebProxy = System.Net.WebRequest.DefaultWebProxy
+							Dim Proxy As System.Net.WebProxy = Nothing
+							If Not DefaultProxy Is Nothing AndAlso Not DefaultProxy.IsBypassed(New Uri(SourceURL)) Then
+								Proxy = New System.Net.WebProxy(DefaultProxy.GetProxy(New Uri(SourceURL)))
+								Proxy.Credentials = DefaultProxy.Credentials
+							End If
 							Request = XenAPI.HTTP.PUT(New Uri(SourceURL), Proxy, m_FullSize, 10000)
 							ImportStream = New FileStream(m_ImportFileName, FileMode.Open, FileAccess.Read)
 					End Select
@@ -557,6 +563,7 @@ Namespace Xen.Restore
 									RaiseEvent JobException(Me, New XENRestoreException(ex.Message, Me))
 									Exit While
 								End Try
+								CurrentTask = XenAPI.Task.get_record(Server.Session, ImportTaskRef.opaque_ref)
 							End If
 							If Interactive Then
 								If Not Progress.ProgressBar1.Value = ActualPercent Then
@@ -569,7 +576,7 @@ Namespace Xen.Restore
 								End If
 							End If
 						Else
-							ErrorCode = 11
+							If CurrentTask.status <> task_status_type.success Then ErrorCode = 11
 							Select Case CurrentTask.status
 								Case task_status_type.cancelling
 									Cancel = True
@@ -606,6 +613,9 @@ Namespace Xen.Restore
 					End If
 
 				Catch ex2 As XenAPI.Failure
+					Logging.LogEvent(Logging.enLogState.enLogState_Error, "Restore", 0, "Import error <" & ex2.Message & ">", DisplayTool.FormatXENError(ex2), 0)
+					ErrorCode = 1028
+					Success = False
 				Catch ex As Exception
 					If Not ZipStream Is Nothing Then
 						ZipStream.Close()
@@ -615,11 +625,24 @@ Namespace Xen.Restore
 					Else
 						RaiseEvent JobException(Me, New XENRestoreException(ex.Message, Me))
 					End If
+					ErrorCode = 1028
 					Success = False
 				Finally
 					' The event listener is stopped on every outcome, including exceptions.
 					If Not XenListener Is Nothing Then
 						XenListener.Cancel()
+					End If
+					Try
+						If Not Request Is Nothing Then
+							Request.Close()
+						End If
+					Catch ex As Exception
+					End Try
+					If Not ImportStream Is Nothing Then
+						ImportStream.Close()
+					End If
+					If Not ZipStream Is Nothing Then
+						ZipStream.Close()
 					End If
 					If Not ImportTaskRef Is Nothing Then
 						If Success Then
@@ -696,6 +719,12 @@ Namespace Xen.Restore
 										VM.async_start(Server.Session, NewVM_Ref, False, False)
 									End If
 								Catch ex As Exception
+									ErrorCode = 1028
+									If Interactive Then
+										MsgBox(ex.Message, MsgBoxStyle.Critical, "Import")
+									Else
+										Logging.LogEvent(Logging.enLogState.enLogState_Error, "Restore", 0, "Import error <" & ex.Message & ">", ex.Message, 0)
+									End If
 								End Try
 							End If
 						End If
@@ -745,7 +774,7 @@ Namespace Xen.Restore
 			Catch ex As System.Exception
 				MainApp.XenDataTool.SetJobStatus(Me.JobID, DataTool.eJobStatus.Failed, m_ImportFileName, VM_NewName)
 				RaiseEvent JobAborted(Me)
-				RaiseEvent JobCompleted(Me, New ImportCompletedEventArgs(Me.Guid, Me, Me.Cancel, ErrorCode))
+				RaiseEvent JobCompleted(Me, New ImportCompletedEventArgs(Me.Guid, Me, Me.Cancel, If(ErrorCode = 0, 1028, ErrorCode)))
 				Logging.LogEvent(Logging.enLogState.enLogState_Debug, "Restore", 0, "Importer Thread finished (Result: " & Success.ToString & ")", "Thread: " & Me.[Guid].ToString, 0)
 				IsAlive = False
 				Return False
@@ -773,6 +802,7 @@ Namespace Xen.Restore
 				Dim HostRef As String = Server.Session.this_host
 				VM.copy_bios_strings(Server.Session, NewVMRef, HostRef)
 			Catch ex As Exception
+				Throw
 			End Try
 		End Sub
 
@@ -837,6 +867,8 @@ Namespace Xen.Restore
 				End If
 				Result &= BinaryTool.GetOffset(FileBuffer, 0, FirstChunk)
 			End While
+			FileStream.Close()
+			FileArchive.Close()
 			Return Result
 		End Function
 
