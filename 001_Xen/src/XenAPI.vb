@@ -18,7 +18,7 @@ Public Class SessionCollection
     End Sub
 
     Public Shadows Function Add(ByVal Item As SessionItem) As Integer
-        MyBase.Add(Item)
+        Return MyBase.Add(Item)
     End Function
 
     Default Public ReadOnly Property Item(ByVal Index As Integer) As SessionItem
