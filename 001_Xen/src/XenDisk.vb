@@ -412,7 +412,7 @@ Public Class ImageMaker
                     CreateTarInputStream(ZipInputStream, ItemEntry)
                 End If
             Catch ex As Exception
-                _StreamOpened = True
+                _StreamOpened = False
             End Try
         Finally
         End Try
@@ -453,8 +453,8 @@ Class ListViewComparer
         ' dates, and otherwise as text. A column of mixed values falls back to text order.
         If m_SortOrder = SortOrder.Ascending Then
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                Dim v As Double = Val(string_x)
-                Return v.CompareTo(Val(string_y))
+                Dim v As Double = CDbl(string_x)
+                Return v.CompareTo(CDbl(string_y))
             Else
                 If IsDate(string_x) And IsDate(string_y) Then
                     Dim v As DateTime = DateTime.Parse(string_x)
@@ -465,8 +465,8 @@ Class ListViewComparer
             End If
         Else
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                Dim v As Double = Val(string_y)
-                Return v.CompareTo(Val(string_x))
+                Dim v As Double = CDbl(string_y)
+                Return v.CompareTo(CDbl(string_x))
             Else
                 If IsDate(string_x) And IsDate(string_y) Then
                     Dim v As DateTime = DateTime.Parse(string_y)
@@ -519,8 +519,9 @@ Module Logging
         ' that.
         Static cnt As Int32 = 0
 
+        Dim cmd As SQLite.SQLiteCommand = Nothing
         Try
-            Dim cmd As New SQLite.SQLiteCommand
+            cmd = New SQLite.SQLiteCommand
             cmd.Connection = MainApp.XenDataTool.Connection
 
             cmd.Parameters.Add("TaskID", DbType.Int32).Value = TaskID
@@ -543,16 +544,18 @@ Module Logging
         Catch ex As Exception
             ret = False
         Finally
-
+            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
+        Return ret
     End Function
     ''' <summary>
     ''' Returns the number of deleted rows, or 0 when purging is disabled or the delete fails.
     ''' </summary>
     Friend Function AutoDeleteEventLog() As Int32
+        Dim cmd As SQLite.SQLiteCommand = Nothing
         Try
             If Xen.Backup.XENBackupSettings.DeleteEventLog Then
-                Dim cmd As New SQLite.SQLiteCommand
+                cmd = New SQLite.SQLiteCommand
                 cmd.Connection = MainApp.XenDataTool.Connection
                 ' The cutoff is midnight today minus the configured days. With 30 days, entries
                 ' logged before midnight 30 days ago are deleted.
@@ -568,6 +571,8 @@ Module Logging
                 Return Ret
             End If
         Catch ex As Exception
+        Finally
+            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
         Return 0
     End Function
@@ -589,8 +594,9 @@ Module Logging
         End Select
 
         Dim ret As Boolean = True
+        Dim cmd As SQLite.SQLiteCommand = Nothing
         Try
-            Dim cmd As New SQLite.SQLiteCommand
+            cmd = New SQLite.SQLiteCommand
             cmd.Connection = MainApp.XenDataTool.Connection
 
             cmd.Parameters.Add("TaskID", Data.DbType.Int32).Value = 0
@@ -612,7 +618,7 @@ Module Logging
         Catch ex As Exception
             ret = False
         Finally
-
+            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
         Return ret
     End Function
