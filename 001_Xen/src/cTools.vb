@@ -28,6 +28,8 @@ Friend Class cTools
             If ex.ErrorCode = 10061 Then
                 TCPPortInUse = False
             End If
+        Finally
+            NetSocket.Close()
         End Try
 
     End Function
@@ -45,7 +47,7 @@ Friend Class cTools
         Return Not PathIsNetworkPath(Path)
 
     End Function
-    Private Declare Auto Function PathIsUNC Lib "shlwapi.dll" Alias "PathIsUNCA" (ByVal pszPath As String) As Integer
+    Private Declare Auto Function PathIsUNC Lib "shlwapi.dll" Alias "PathIsUNC" (ByVal pszPath As String) As Integer
     Private Shared Function IsUNCPathValid(ByVal spath As String) As Boolean
         Return PathIsUNC(spath) = 1
     End Function
