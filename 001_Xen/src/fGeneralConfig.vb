@@ -92,6 +92,7 @@ Public Class fGeneralConfig
 
         Me.txtGlobalPath.Text = CStr(MainApp.XenDataTool.GlobalSettingGet("GlobalBasePath", String.Empty))
         Me.txtManualUpdateURL.Tag = My.Computer.Registry.GetValue(_regRoot, "UpdateRemotePath", _standardUpdateURL)
+        If Me.txtManualUpdateURL.Tag Is Nothing Then Me.txtManualUpdateURL.Tag = _standardUpdateURL
         If Me.txtManualUpdateURL.Tag = _standardUpdateURL Then
             Me.txtManualUpdateURL.Text = String.Empty
             Me.chkManualUpdateURL.Checked = False
@@ -104,7 +105,7 @@ Public Class fGeneralConfig
         ' unchecked, visibility is still synced.
         chkManualUpdateURL_CheckedChanged(Nothing, Nothing)
         ' When the value is missing, automatic updates default to on.
-        Me.chkAutoUpdate.Checked = CBool(My.Computer.Registry.GetValue(_regRoot, "AutoUpdate", True))
+        Me.chkAutoUpdate.Checked = CBool(If(My.Computer.Registry.GetValue(_regRoot, "AutoUpdate", True), True))
         LoadData = True
     End Function
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
@@ -119,7 +120,8 @@ Public Class fGeneralConfig
             mail.Body = "Dies ist eine Testnachricht von Evrolor XenBackup"
             mail.Send()
         Catch ex As Exception
-
+            Cursor.Current = Cursors.Default
+            MsgBox("Testnachricht konnte nicht gesendet werden: " & ex.Message, MsgBoxStyle.Critical)
         End Try
         Cursor.Current = Cursors.Default
     End Sub
