@@ -290,6 +290,7 @@ Public Class fImportVM
 
         Catch ex As Exception
             intJobID = 0
+            MessageBox.Show(ex.Message, "Import", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
         End Try
 
@@ -556,12 +557,13 @@ Public Class fImportVM
 
         Try
             If Not Server Is Nothing Then
-                ' Login and lookup errors are swallowed. The dialog stays open with whatever lists
+                ' Login and lookup errors are shown to the user. The dialog stays open with whatever lists
                 ' were already loaded.
                 If Not Server.LoggedIn Then Server.Login()
                 Me.LoadStorages()
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Import", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Cursor.Current = Cursors.Default
@@ -584,9 +586,9 @@ Public Class fImportVM
     End Sub
 
     Private Sub btnSaveOva_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveOva.Click
+        Dim ofd As New SaveFileDialog
         Try
-            Dim ofd As New SaveFileDialog
-            ofd.Filter = "XVA (ova.xml)|ova.xml|Alle Dateien (*.*)|*.*)"
+            ofd.Filter = "XVA (ova.xml)|ova.xml|Alle Dateien (*.*)|*.*"
             ofd.FilterIndex = 1
             ofd.FileName = "ova.xml"
             ' The last save path is kept per user in the registry. The first time, the dialog
@@ -609,9 +611,10 @@ Public Class fImportVM
             Else
                 Exit Sub
             End If
-            ofd.Dispose()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "ova.xml", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            ofd.Dispose()
         End Try
     End Sub
 
