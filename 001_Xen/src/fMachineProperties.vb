@@ -91,9 +91,11 @@ Public Class fMachineProperties
                         XenAPI.VM.async_start(Me.Session, Me.MachineNode.Machine.MachineRef, False, True)
                 End Select
             ElseIf (newStatus = "Angehalten") Then
-                ' Unlike the other branches, this call is synchronous and does not check oldPower.
+                ' Unlike the other branches, this call is synchronous and only skips a VM that is already suspended.
                 ' A XenAPI.Failure from it lands in the Catch below, and the dialog stays open.
-                XenAPI.VM.suspend(Me.Session, Me.MachineNode.Machine.MachineRef)
+                If (oldPower <> vm_power_state.Suspended) Then
+                    XenAPI.VM.suspend(Me.Session, Me.MachineNode.Machine.MachineRef)
+                End If
             End If
 
 
@@ -147,6 +149,7 @@ Public Class fMachineProperties
         Me.ItemPanel2.Items.Clear()
         Me.ItemPanelVDI.Items.Clear()
         Me.LVGuestMetrics.Items.Clear()
+        Me.txtBIOS.Clear()
         Dim oButton As ButtonItem
         Try
             ' SRList must be current before a disk's context menu is built in
@@ -399,7 +402,7 @@ Public Class fMachineProperties
 
             oRes = True
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         Finally
             ItemPanel1.RecalcLayout()
             ItemPanel2.RecalcLayout()
@@ -450,9 +453,10 @@ Public Class fMachineProperties
         Dim VDIName As String = String.Empty
         Dim TransferredBytes As Long = 0
         Dim fsTarget As System.IO.FileStream = Nothing
+        Dim rs_get As System.Net.WebResponse = Nothing
         Try
             Dim saveMetaFileDialog As New System.Windows.Forms.SaveFileDialog()
-            saveMetaFileDialog.Filter = "Xen Virtual Appliance (Metadata.xva)|Metadata.xva|Alle Dateien (*.*)|*.*)"
+            saveMetaFileDialog.Filter = "Xen Virtual Appliance (Metadata.xva)|Metadata.xva|Alle Dateien (*.*)|*.*"
             saveMetaFileDialog.FilterIndex = 1
             saveMetaFileDialog.FileName = "Metadata.xva"
             If (Backup.XENBackupSettings.LastMetaExportFile = String.Empty) Then
@@ -489,7 +493,7 @@ Public Class fMachineProperties
             Dim nc As New System.Net.NetworkCredential(Machine.Server.ServerUserName, Machine.Server.ServerPassword)
 
             wr_get.Credentials = nc
-            Dim rs_get As System.Net.WebResponse = wr_get.GetResponse
+            rs_get = wr_get.GetResponse
             Dim GetStream As System.IO.Stream = rs_get.GetResponseStream
             Dim myReadStream As New System.IO.BinaryReader(GetStream)
 
@@ -516,6 +520,7 @@ Public Class fMachineProperties
             MessageBox.Show(ex0.Message, "Metadaten exportieren", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
             If fsTarget IsNot Nothing Then fsTarget.Dispose()
+            If rs_get IsNot Nothing Then rs_get.Close()
         End Try
 
     End Sub
