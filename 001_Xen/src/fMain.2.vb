@@ -286,6 +286,7 @@ Partial Public Class fMain
                 Call CheckServerData()
             End If
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(ex.Message, MainApp.Company, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         Finally
             frms.Close()
             frms.Dispose()
