@@ -165,6 +165,7 @@ Partial Public Class fMain
         Dim myDlg As New fInfo
 
         myDlg.ShowDialog(Me)
+        myDlg.Dispose()
 
     End Sub
 
