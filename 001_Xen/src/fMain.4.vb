@@ -75,6 +75,7 @@ Partial Public Class fMain
     ''' </summary>
     Private Sub ShowExplorerSubMenu(ByVal dgv As DevComponents.DotNetBar.Controls.DataGridViewX, ByVal RowIndex As Integer)
         btnDoneBackups.SubItems.Clear()
+        btnDoneBackups.Enabled = False
         If dgv.Rows(RowIndex).Cells("Status").Value = "Erfolgreich" Then
             Dim JobID As Integer = dgv.Rows(RowIndex).Tag
             Dim sFilename As String = dgv.Rows(RowIndex).Cells("FileName").Value
@@ -127,16 +128,18 @@ Partial Public Class fMain
         GetJobType = eJobTypes.Backup
         Try
 
-            Dim Cmd_Sel As New SQLiteCommand("SELECT * FROM Jobs WHERE ID=?", XenDataTool.Connection)
+            Using Cmd_Sel As New SQLiteCommand("SELECT * FROM Jobs WHERE ID=?", XenDataTool.Connection)
             Cmd_Sel.Parameters.Add("ID", DbType.Int32).Value = JobID
             If XenDataTool.Connection.State <> ConnectionState.Open Then XenDataTool.Connection.Open()
-            Dim Reader As SQLiteDataReader = Cmd_Sel.ExecuteReader
+            Using Reader As SQLiteDataReader = Cmd_Sel.ExecuteReader
             If Reader.HasRows Then
                 If Reader.Read Then
                     GetJobType = Reader("JobType")
                 End If
             End If
             Reader.Close()
+            End Using
+            End Using
         Catch ex As Exception
 
         End Try
@@ -249,7 +252,7 @@ Partial Public Class fMain
         XenBrowser1.NewBackup(sender, e)
     End Sub
 
-    Private Sub ButtonItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonItem16.Click
+    Private Sub ButtonItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim XenDBFile As String = String.Empty
         Dim fd As New OpenFileDialog()
         fd.Title = "Datenbank öffnen..."
@@ -271,6 +274,7 @@ Partial Public Class fMain
             Dim ConnectionString As String = String.Format("Data Source={0};Version=3;", fd.FileName)
             ' Order matters: the new DataTool replaces the old one first, then the service is
             ' told, then the tree loads from the new database.
+            If XenDataTool IsNot Nothing AndAlso XenDataTool.Connection IsNot Nothing Then XenDataTool.Connection.Close()
             XenDataTool = New Xen.Backup.DataTool(ConnectionString)
             XenDataTool.CheckUpdate()
             btnDatabase.Text = Path.GetFileName(XENBackupSettings.DatabaseForcedFile)
@@ -325,12 +329,13 @@ Partial Public Class fMain
         End If
     End Sub
 
-    Private Sub btnDatabase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDatabase.Click
+    Private Sub btnDatabase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDatabase.Click, ButtonItem16.Click
         Try
-            ' Any exception from switching the database is swallowed here.
+            ' Any exception from switching the database is reported here.
             ButtonItem16_Click(sender, e)
         Catch ex As Exception
-
+            XenBrowser1.AdvTree1.ResumeLayout()
+            MessageBox.Show(ex.Message, "Datenbank öffnen", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -349,7 +354,7 @@ Partial Public Class fMain
 
         Dim Job_ID As Integer = CInt(DgvJobsDone.SelectedRows(0).Tag)
         Try
-            Dim Cmd_LetzteTasks As New SQLiteCommand
+            Using Cmd_LetzteTasks As New SQLiteCommand
             Cmd_LetzteTasks.Connection = XenDataTool.Connection
             ' Job_ID is an Integer, so the concatenated SQL holds only a number.
             Dim Row As DataRow = XenDataTool.GetDataRow("SELECT * FROM Jobs WHERE ID=" & Job_ID)
@@ -366,7 +371,7 @@ Partial Public Class fMain
                 End Select
             Next
             ' The Jobs table must have the columns JobStatus, StartDatum and EndDatum. Otherwise
-            ' the lookup throws and the handler ends without a message.
+            ' the lookup throws and the handler shows the error.
             ' Planned, the status the service's cRestore picks up.
             Cmd_LetzteTasks.Parameters("JobStatus").Value = DataTool.eJobStatus.Waiting
 
@@ -380,10 +385,11 @@ Partial Public Class fMain
 
             End If
             Cmd_LetzteTasks.Dispose()
+            End Using
             If Not ServiceControl Is Nothing Then ServiceControl.RunScheduler()
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, sender.Text)
         End Try
     End Sub
 
@@ -403,17 +409,19 @@ Partial Public Class fMain
                 MessageBox.Show("Die Sicherung exisitiert nicht (mehr?):" & vbNewLine & vbNewLine & sFilename, sender.text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Exit Sub
             End If
-            Dim Cmd_Sel As New SQLiteCommand("SELECT * FROM Jobs WHERE ID=?", XenDataTool.Connection)
+            Using Cmd_Sel As New SQLiteCommand("SELECT * FROM Jobs WHERE ID=?", XenDataTool.Connection)
             Cmd_Sel.Parameters.Add("ID", DbType.Int32).Value = JobID
             If XenDataTool.Connection.State <> ConnectionState.Open Then XenDataTool.Connection.Open()
-            Dim Reader As SQLiteDataReader = Cmd_Sel.ExecuteReader(CommandBehavior.SingleResult)
+            Using Reader As SQLiteDataReader = Cmd_Sel.ExecuteReader(CommandBehavior.SingleResult)
             If Reader.HasRows Then
                 If Reader.Read Then
                     ServerID = Reader("ServerID")
                 End If
             End If
             Reader.Close()
+            End Using
             Cmd_Sel.Dispose()
+            End Using
 
             ' A ServerID of 0, meaning no job row or no stored server, ends without any message.
             If ServerID > 0 Then
