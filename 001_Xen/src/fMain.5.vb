@@ -11,6 +11,7 @@ Partial Public Class fMain
     Inherits System.Windows.Forms.Form
 
     Private Sub ButtonItem19_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonItem19.Click
+        If DgvTasks.SelectedRows.Count = 0 Then Return
         Dim item As Backup.MachineItem = DirectCast(DgvTasks.SelectedRows(0).Tag, Backup.MachineItem)
         Dim xMachineID = item.ID
         Dim schItem As New Backup.SchedulerItem(xMachineID, MainApp.XenDataTool)
@@ -252,6 +253,7 @@ Partial Public Class fMain
 
     Private Sub ButtonItem18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonItem18.Click
         Dim ServiceControl As New XenBackupController(False)
+        Try
         If ServiceControl.Connect Then
 
             Dim success As Integer = 0
@@ -274,9 +276,11 @@ Partial Public Class fMain
             stw.Stop()
             MessageBox.Show("Reaktionszeit für 100 Versuche:" & vbNewLine & Math.Round(stw.Elapsed.TotalSeconds, 2) & " Sekunde/n.", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
+        Finally
         ' Disconnect runs even when Connect failed. This local controller hides the form's
         ' ServiceControl field.
         ServiceControl.Disconnect()
+        End Try
 
     End Sub
 
@@ -337,7 +341,7 @@ Partial Public Class fMain
             End While
 
             If bFound Then
-                Dim FS As New IO.FileStream("F:\testova.xml", IO.FileMode.Create)
+                Using FS As New IO.FileStream("F:\testova.xml", IO.FileMode.Create)
                 Dim size As Integer = 2048
                 ' In VB this declares indices 0 to size, giving a 2049-byte buffer. Read is passed
                 ' the full length.
@@ -354,6 +358,7 @@ Partial Public Class fMain
                 FS.Flush()
                 FS.Close()
                 FS.Dispose()
+                End Using
             End If
 
 
@@ -515,7 +520,7 @@ Partial Public Class fMain
 
     End Sub
     Public Shared Function PDFViewerAvailable() As Boolean
-        Dim pdfApplications As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(".pdf")
+        Using pdfApplications As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(".pdf")
         ' Only the presence of the .pdf key is tested, not whether a program is registered under
         ' it.
         If pdfApplications Is Nothing Then
@@ -523,6 +528,7 @@ Partial Public Class fMain
         Else
             Return True
         End If
+        End Using
 
     End Function
 
@@ -605,6 +611,13 @@ Partial Public Class fMain
 
         Catch ex As Exception
 
+        Finally
+            If Not dr Is Nothing Then
+                dr.Close()
+            End If
+            If Not cmd Is Nothing Then
+                cmd.Dispose()
+            End If
         End Try
     End Sub
 
