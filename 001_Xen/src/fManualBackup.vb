@@ -67,6 +67,7 @@ Public Class fManualBackup
         ' If there is no room for a snapshot, no job is created and the dialog stays open.
         Dim free As Boolean = Xen.Backup.DisplayTool.CheckFreeSpaceSnapshot(xenServ, Backup.Machine.UUID)
         If Not free Then
+            xenServ.Logout()
             Return
         End If
 
@@ -75,7 +76,7 @@ Public Class fManualBackup
         If Not cTools.IsLocalPath(tExportPath.Text) Then
             ' A non-local path in drive-letter form such as "Z:\Backups" is replaced by its UNC
             ' form. An empty lookup result keeps the text as typed.
-            If tExportPath.Text.Substring(1, 2) = ":\" Then
+            If tExportPath.Text.Length >= 3 AndAlso tExportPath.Text.Substring(1, 2) = ":\" Then
                 Dim sDrive As String
                 sDrive = cTools.GetUncFromMappedDrive(tExportPath.Text)
                 If Not sDrive = String.Empty Then
@@ -117,7 +118,6 @@ Public Class fManualBackup
 
             cmd.Connection = MainApp.XenDataTool.Connection
 
-            cmd.Parameters.Add("DisplayName", DbType.String).Value = Me.tDisplayName.Text
             cmd.Parameters.Add("VirtualMachineID", DbType.Int32).Value = VirtualMachineID
             cmd.Parameters.Add("UUID", DbType.String).Value = Backup.Machine.UUID
             cmd.Parameters.Add("ScheduleType", DbType.Int32).Value = Xen.Backup.SchedulerItem.eSchedulerType.SchedulerOnce
