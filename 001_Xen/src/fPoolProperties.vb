@@ -48,12 +48,12 @@ Public Class fPoolProperties
                 Pool.set_name_description(ServerNode.Session, Me.LastPoolData.opaque_ref, Me.tDescription.Text)
             End If
 
-            ' Any exception skips this line and is swallowed, so the method returns False. A name
+            ' Any exception skips this line and is shown to the user, so the method returns False. A name
             ' change already sent stays on the server even if the description fails.
             b = True
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, , "Error")
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -101,6 +101,7 @@ Public Class fPoolProperties
             ' This is the master host record; it is used to bold the master in the list and to
             ' fill tServer.
             Dim ThisHost As XenAPI.Host = XenAPI.Host.get_record(Me.Server.Session, Me.PoolNode.Pool.master)
+            ThisHost.opaque_ref = Me.PoolNode.Pool.master.opaque_ref
             Dim ActHost As DevComponents.DotNetBar.ButtonItem
             ' Hosts
             Dim Hosts As Dictionary(Of XenRef(Of Host), Host) = Host.get_all_records(Me.Server.Session)
@@ -115,7 +116,7 @@ Public Class fPoolProperties
 
                 ActHost.Image = My.Resources.server_from_client
                 ' Bold marks the master; HotFontBold keeps it bold while the mouse is over it.
-                ActHost.FontBold = (ThisHost.opaque_ref = ThisHostKey.Value.opaque_ref)
+                ActHost.FontBold = (ThisHost.opaque_ref = ThisHostKey.Key.opaque_ref)
                 ActHost.HotFontBold = ActHost.FontBold
 
                 Me.ItemPanelHosts.Items.Add(ActHost)
@@ -236,7 +237,7 @@ Public Class fPoolProperties
             ' up to that point.
             Result = True
         Catch ex As Exception
-
+            MsgBox(ex.Message, , "Error")
         Finally
 
         End Try
@@ -276,8 +277,8 @@ Public Class fPoolProperties
 
             If Not lHostFromIds.ContainsKey(ThisPBDData.Value.host.opaque_ref) Then
                 lHostFromIds.Add(ThisPBDData.Value.host.opaque_ref.ToString, New List(Of SR))
-                ' Only the SR of the first PBD found for the session's own host is kept; its uuid
-                ' gets the "Default" marker below.
+                ' Only the SR of the first PBD found for the session's own host is kept as a fallback;
+                ' the pool default SR, when set, replaces it for the "Default" marker below.
                 If Me.Server.Session.this_host = ThisPBDData.Value.host.opaque_ref Then
                     sDefaultSR_UUID = d.uuid
                 End If
@@ -296,6 +297,7 @@ Public Class fPoolProperties
             Try
                 If lDefaultSRRef.opaque_ref <> "OpaqueRef:NULL" Then
                     lDefaultSR = SR.get_record(Me.Server.Session, lDefaultSRRef)
+                    sDefaultSR_UUID = lDefaultSR.uuid
                     Exit For
                 End If
             Catch
@@ -432,6 +434,8 @@ Public Class fPoolProperties
         Dim DownloadUrl As String = String.Empty
         Dim lTotalSize As Long = 0L
         Dim fs As System.IO.FileStream = Nothing
+        Dim myWebResp As System.Net.WebResponse = Nothing
+        Dim TaskId As XenRef(Of XenAPI.Task) = Nothing
         Try
             Dim SFD As New System.Windows.Forms.SaveFileDialog
             SFD.Filter = "Xen Pool Configuration (*.pool)|*.pool|Alle Dateien (*.*)|*.*"
@@ -464,7 +468,7 @@ Public Class fPoolProperties
 
             ' The task ref goes into the download URL below and is destroyed once the dump has
             ' been written.
-            Dim TaskId As XenRef(Of XenAPI.Task) = XenAPI.Task.create(Me.Server.Session, "Pool Configuration Backup", "by XenBackup")
+            TaskId = XenAPI.Task.create(Me.Server.Session, "Pool Configuration Backup", "by XenBackup")
 
             DownloadUrl = Me.Server.Session.Url & "/pool/xmldbdump?session_id=" & Me.Server.Session.uuid & "&task_id=" & TaskId.opaque_ref
 
@@ -476,7 +480,7 @@ Public Class fPoolProperties
             Dim myCred As New System.Net.NetworkCredential(Me.Server.ServerUserName, Me.Server.ServerPassword)
             MyReq.Credentials = myCred
 
-            Dim myWebResp As System.Net.WebResponse = MyReq.GetResponse()
+            myWebResp = MyReq.GetResponse()
             Dim myResponseStream As System.IO.Stream = myWebResp.GetResponseStream()
 
             Dim myStreamReader As System.IO.BinaryReader = New System.IO.BinaryReader(myResponseStream)
@@ -527,7 +531,19 @@ Public Class fPoolProperties
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Metadaten exportieren (Pool)", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            If TaskId IsNot Nothing Then
+                Try
+                    XenAPI.Task.destroy(Me.Server.Session, TaskId)
+                Catch
+                End Try
+            End If
         Finally
+            If myWebResp IsNot Nothing Then
+                myWebResp.Close()
+            End If
+            If fs IsNot Nothing Then
+                fs.Close()
+            End If
 
         End Try
     End Sub
