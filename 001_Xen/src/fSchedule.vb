@@ -429,6 +429,10 @@ Partial Public Class fSchedule
         Dim MyCount As Integer
 
 
+        If Not (PathNameIsValid(TxtBackupFilePath.Text) AndAlso PathNameIsValid(txtSubFolderName.Text) AndAlso PathNameIsValid(txtCurrentSubFolder.Text)) Then
+            Exit Sub
+        End If
+
         tmp = Path.Combine(TxtBackupFilePath.Text, txtSubFolderName.Text)
 
         If chkCurrentSubFolder.Checked = True Then
@@ -459,9 +463,9 @@ Partial Public Class fSchedule
                 OutputSize = TextRenderer.MeasureText(tmp2, lblOutputName.Font)
                 ' Each pass keeps the path root, puts "\..." after it and drops one more leading
                 ' character of the rest, until the text plus a 10 pixel margin fits the label.
-                Do While OutputSize.Width + 10 > rc.Width
+                Do While OutputSize.Width + 10 > rc.Width AndAlso Len(tmp4) + MyCount <= Len(tmp)
                     OutputSize = TextRenderer.MeasureText(tmp2, lblOutputName.Font)
-                    tmp2 = tmp4 & "\..." & Mid$(tmp, Len(tmp4) + MyCount)
+                    tmp2 = tmp4 & "\..." & Mid$(tmp, Math.Max(1, Len(tmp4) + MyCount))
                     MyCount = MyCount + 1
                 Loop
             End If
@@ -581,8 +585,8 @@ Partial Public Class fSchedule
                 ' The comparison is lower-case so a UUID that differs only in case does not count
                 ' as a new machine and trigger the rename prompt.
                 If tmpmachine.UUID.ToLower <> SchedulerItem.UUID.ToLower Then
-                    SchedulerItem.SetUUID(tmpmachine.UUID, tmpmachine.DisplayName)
                     EnsureBackupDisplayName(tmpmachine)
+                    SchedulerItem.SetUUID(tmpmachine.UUID, tmpmachine.DisplayName)
 
                 End If
                 ' The server ID always follows the selected machine's server, even when the
@@ -642,7 +646,7 @@ Partial Public Class fSchedule
             ' Clearing the machine selection raises cboMaschine_SelectedIndexChanged, which clears
             ' the item's UUID once the handle exists.
             cboMaschine.SelectedIndex = -1
-            If Me.IsHandleCreated = True Then
+            If Me.IsHandleCreated = True AndAlso ServerInfo IsNot Nothing Then
                 SelectedMachine = DirectCast(cboMaschine.SelectedItem, XENMachine)
                 If MessageBox.Show("Sie haben die Sicherungsart geändert." & vbNewLine & "Soll das Sicherungsverzeichnis automatisch angepasst werden?", "Sicherungsart geändert", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                     Me.TxtDisplayname.Text = "Pool: " & ServerInfo.DisplayName
