@@ -42,6 +42,7 @@ Public Class fServerProperties
             End If
             Return True
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Server.DisplayName)
 
         Finally
             Cursor.Current = Cursors.Default
@@ -112,7 +113,7 @@ Public Class fServerProperties
             Next
             Dim SortList As List(Of KeyValuePair(Of XenRef(Of XenAPI.SR), XenAPI.SR)) = XENSortTool.SortDictionary_SR(WorkOutList)
 
-            For Each SRItem In WorkOutList
+            For Each SRItem In SortList
                 Dim ThisSR As XenAPI.SR = SRItem.Value
                 MenuItem = Xen.Backup.DisplayTool.GetStorageButton(ThisSR)
                 ItemPanelStorage.Items.Add(MenuItem)
@@ -182,13 +183,14 @@ Public Class fServerProperties
                 tLinux.Text = "unbekannt"
             End If
 
-            ' True is returned only when every step succeeded. A Failure shows a message box, and
-            ' any other exception returns False silently.
+            ' True is returned only when every step succeeded. A Failure shows the formatted
+            ' server error, any other exception its message.
             LoadProperties = True
 
         Catch eX As XenAPI.Failure
             MsgBox(Backup.DisplayTool.FormatXENError(eX), MsgBoxStyle.Critical, Server.DisplayName)
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Server.DisplayName)
 
         Finally
 
@@ -244,6 +246,7 @@ Public Class fServerProperties
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Server.DisplayName)
 
         Finally
             Cursor.Current = Cursors.Default
@@ -265,6 +268,7 @@ Public Class fServerProperties
                 For i As Integer = ItemPanelTasks.Items.Count - 1 To 0 Step -1
                     Dim Item As DevComponents.DotNetBar.ButtonItem = TryCast(ItemPanelTasks.Items(i), DevComponents.DotNetBar.ButtonItem)
                     If Not Item Is Nothing Then
+                        Try
                         Dim XenTask As XenAPI.Task = XenAPI.Task.get_record(Server.Session, Item.Tag)
                         If Not XenTask Is Nothing Then
                             ' The match is case-insensitive against the whole rendered text
@@ -280,6 +284,9 @@ Public Class fServerProperties
                                 ItemPanelTasks.RecalcLayout()
                             End If
                         End If
+                        Catch ex As Exception
+                            MsgBox(ex.Message, MsgBoxStyle.Critical, Server.DisplayName)
+                        End Try
 
                     End If
                 Next
