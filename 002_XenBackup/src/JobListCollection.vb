@@ -17,7 +17,7 @@ Public Class JobListCollection
     End Sub
 
     Public Function Add(ByVal Item As JobListItem) As Integer
-        MyBase.Add(Item)
+        Return MyBase.Add(Item)
     End Function
 
     Default Public ReadOnly Property Item(ByVal Index As Integer) As JobListItem
