@@ -71,7 +71,7 @@ Public Class ProjectInstaller
                     ServiceProcessInstaller1.Account = ServiceAccount.User
                     If Context.Parameters.ContainsKey("SERVICE_USER") Then
                         Dim username As String = Context.Parameters("SERVICE_USER").ToString
-                        Dim pass As String = Context.Parameters("SERVICE_PASSWORD").ToString
+                        Dim pass As String = Context.Parameters("SERVICE_PASSWORD")
 
                         If Not username.Contains("\") Then
                             If Not username.Contains("@") Then
@@ -104,7 +104,7 @@ Public Class ProjectInstaller
             ' handles it, and the service is not started.
             If Context.Parameters("AUTORUN").ToLower = "true" Then
                 Dim i As ShowProgress = Nothing
-                Dim sc As ServiceProcess.ServiceController
+                Dim sc As ServiceProcess.ServiceController = Nothing
                 Try
                     Cursor.Current = Cursors.WaitCursor
 
@@ -126,6 +126,10 @@ Public Class ProjectInstaller
                 Catch ex As Exception
 
                 Finally
+                    If Not sc Is Nothing Then
+                        sc.Dispose()
+                        sc = Nothing
+                    End If
                     If Not i Is Nothing Then
                         i.Dispose()
                         i = Nothing
