@@ -142,6 +142,24 @@ Public Class BackupPlanTests
         Assert.Equal(CInt(DataTool.eJobStatus.Abgeschlossen), CInt(Row("SELECT * FROM Jobs WHERE TaskID=" & TaskID)("JobStatus")))
     End Sub
 
+    <Fact>
+    Public Sub ARunningTaskIsCountedAndServiceStopAbortsIt()
+        Dim Tool As Type = Service.GetType("Xen.Backup.ThreadingTool")
+        Dim Threads As Collections.Hashtable = CType(Tool.GetField("TaskThreads").GetValue(Nothing), Collections.Hashtable)
+        Dim Task As New Threading.Thread(Sub() Threading.Thread.Sleep(30000)) With {.IsBackground = True}
+        Task.Start()
+        Dim Key As String = Guid.NewGuid.ToString
+        Threads.Add(Key, New ThreadInstance(Task, New XENBackup(Data.GetServerInfo(1), Nothing, XENBackup.eXenBackupType.PoolBackupMeta)))
+        Try
+            Assert.Equal(1, CInt(Tool.GetMethod("RunningTaskThreads").Invoke(Nothing, Nothing)))
+            ' What service stop calls.
+            Tool.GetMethod("AbortAllTasks").Invoke(Nothing, Nothing)
+            Assert.True(Task.Join(5000))
+        Finally
+            Threads.Remove(Key)
+        End Try
+    End Sub
+
     ' A minimal SMTP server: answers every command, keeps each message's text.
     Private Shared Sub SmtpSink(Listener As TcpListener, Mails As List(Of String))
         Try

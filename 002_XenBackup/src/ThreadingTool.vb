@@ -40,7 +40,7 @@ Friend Module ThreadingTool
     End Function
 
     ''' <summary>
-    ''' Counts only tasks whose thread state includes SuspendRequested and whose instance reports
+    ''' Counts only tasks whose thread has not stopped and whose instance reports
     ''' IsAlive. Such tasks that are no longer alive are cancelled instead of counted. Instances of
     ''' other types are never counted.
     ''' </summary>
@@ -57,7 +57,7 @@ Friend Module ThreadingTool
             ' The Try sits inside the loop so one failing entry is logged without stopping the
             ' count of the rest.
             Try
-                If (Task.Thread.ThreadState And (Threading.ThreadState.SuspendRequested)) = (Threading.ThreadState.SuspendRequested) Then
+                If (Task.Thread.ThreadState And Threading.ThreadState.Stopped) = 0 Then
 
                     If TypeOf (Task.Instance) Is XENBackup = True Then
                         Dim b = TryCast(Task.Instance, XENBackup)
@@ -97,8 +97,7 @@ Friend Module ThreadingTool
     End Function
 
     ''' <summary>
-    ''' Aborts only threads whose state includes SuspendRequested. Other entries keep running and
-    ''' stay in the table.
+    ''' Aborts every thread that has not stopped. All entries stay in the table.
     ''' </summary>
     Public Sub AbortAllTasks()
         Dim hashenumerator As IDictionaryEnumerator = TaskThreads.GetEnumerator()
@@ -112,7 +111,7 @@ Friend Module ThreadingTool
             ' A failure on one entry is logged and the loop moves on to the next.
             Try
                 Dim sGuid As String = CStr(entry.Key)
-                If (Task.Thread.ThreadState And (Threading.ThreadState.SuspendRequested)) = (Threading.ThreadState.SuspendRequested) Then
+                If (Task.Thread.ThreadState And Threading.ThreadState.Stopped) = 0 Then
                     Task.Thread.Abort()
                 End If
             Catch Ex As XenAPI.Failure
