@@ -69,7 +69,7 @@ Module Logging
     ''' <param name="TaskID">TaskID. Kann 0 sein.</param>
     Public Function LogEvent(ByVal State As enLogState, ByVal EventName As String, ByVal ErrCode As Integer, ByVal ShortMsg As String, ByVal LongMsg As String, Optional ByVal TaskID As Integer = 0) As Boolean
         Dim fRet As Boolean
-        Dim SQLCmd As Data.SQLite.SQLiteCommand
+        Dim SQLCmd As Data.SQLite.SQLiteCommand = Nothing
         Dim Count As Integer
         Dim Started = Now
         Dim TickString As String
@@ -166,7 +166,7 @@ Module Logging
             ' Any exception ends here with False; the ring buffer and counter stay unchanged.
             fRet = False
         Finally
-
+            If SQLCmd IsNot Nothing Then SQLCmd.Dispose()
         End Try
 
 
@@ -178,11 +178,12 @@ Module Logging
     ''' </summary>
     ''' <remarks>Löscht das Eventlog, sofern eingestellt</remarks>
     Friend Function AutoDeleteEventLog() As Integer
+        Dim cmd As Data.SQLite.SQLiteCommand = Nothing
         Try
             ' Returns the number of deleted rows; it returns 0 when cleanup is off or any error
             ' occurs.
             If XENBackupSettings.DeleteEventLog = True Then
-                Dim cmd As New Data.SQLite.SQLiteCommand
+                cmd = New Data.SQLite.SQLiteCommand
                 cmd.Connection = XenDataTool.Connection
                 ' Today has no time part, so the cutoff is always at midnight. With
                 ' DeleteEventLogDays = 30, rows dated before midnight 30 days ago are removed.
@@ -210,6 +211,8 @@ Module Logging
 
         Catch ex As Exception
 
+        Finally
+            If cmd IsNot Nothing Then cmd.Dispose()
         End Try
         Return 0
 
@@ -246,7 +249,7 @@ Module Logging
     ''' </summary>
     Public Function CheckIfJobGeplantExists(ByVal TaskID As Integer) As Boolean
         Dim fRet As Boolean
-        Dim SQLCmd As Data.SQLite.SQLiteCommand
+        Dim SQLCmd As Data.SQLite.SQLiteCommand = Nothing
         Dim Count As Integer
 
         ' Starts True and the Catch leaves it unchanged, so any error reports the job as existing.
@@ -280,7 +283,7 @@ Module Logging
         Catch ex As Exception
 
         Finally
-
+            If SQLCmd IsNot Nothing Then SQLCmd.Dispose()
         End Try
 
 
