@@ -101,41 +101,46 @@ Public Class XenBackupServer2
 
                 ' new client connection
                 If Not newClient Is Nothing AndAlso newClient.Connected Then
-                    ' create array that send welcome message 
-                    Dim byteSend() As Byte = Encoding.ASCII.GetBytes("XenBackup Service " & My.Application.Info.Version.ToString)
+                    Try
+                        ' create array that send welcome message 
+                        Dim byteSend() As Byte = Encoding.ASCII.GetBytes("XenBackup Service " & My.Application.Info.Version.ToString)
 
-                    ' get network stream for client
-                    Dim stream As NetworkStream = newClient.GetStream()
+                        ' get network stream for client
+                        Dim stream As NetworkStream = newClient.GetStream()
 
-                    ' send message to client
-                    stream.Write(byteSend, 0, byteSend.Length)
+                        ' send message to client
+                        stream.Write(byteSend, 0, byteSend.Length)
 
-                    ' set idle timeout
-                    stream.ReadTimeout = 10000
+                        ' set idle timeout
+                        stream.ReadTimeout = 10000
 
-                    ' create new client worker
-                    Dim clientWorker As New XenBackupServerWorker(Me, newClient, stream)
+                        ' create new client worker
+                        Dim clientWorker As New XenBackupServerWorker(Me, newClient, stream)
 
-                    ' start a worker thread
-                    Dim processingThread As New System.Threading.Thread( _
-                          AddressOf clientWorker.WaitForCommands)
+                        ' start a worker thread
+                        Dim processingThread As New System.Threading.Thread( _
+                              AddressOf clientWorker.WaitForCommands)
 
-                    processingThread.IsBackground = True 'avoid thread abort crash
+                        processingThread.IsBackground = True 'avoid thread abort crash
 
-                    ' add client to workers
-                    clientWorker.OwnerThread = processingThread
+                        ' add client to workers
+                        clientWorker.OwnerThread = processingThread
 
-                    ' The worker is added to both lists before its thread starts, so the cleanup
-                    ' pass can always find a worker for each client.
-                    SyncLock Connections
-                        Connections.Add(clientWorker)
-                    End SyncLock
+                        ' The worker is added to both lists before its thread starts, so the cleanup
+                        ' pass can always find a worker for each client.
+                        SyncLock Connections
+                            Connections.Add(clientWorker)
+                        End SyncLock
 
-                    SyncLock Clients
-                        Clients.Add(newClient)
-                    End SyncLock
+                        SyncLock Clients
+                            Clients.Add(newClient)
+                        End SyncLock
 
-                    processingThread.Start()
+                        processingThread.Start()
+                    Catch
+                        ' client dropped during setup; release it and keep listening
+                        newClient.Close()
+                    End Try
                 End If
                 ' Cleanup runs only after AcceptTcpClient returns. Idle clients are therefore
                 ' released only when another connection arrives or the accept fails.
