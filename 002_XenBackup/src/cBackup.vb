@@ -239,7 +239,7 @@ Public Class cBackup
             ' computed from now.
             If Not objServer.Login() Then
                 SendMailGlobalError(Job, Now, "Failed to login server '" & objServer.DisplayName & "'!")
-                Logging.LogEvent(Logging.enLogState.enLogState_Error, "Backup", 2422, "Failed to login server '" & objServer.DisplayName & "'!", Job.TaskID, 0)
+                Logging.LogEvent(Logging.enLogState.enLogState_Error, "Backup", 2422, "Failed to login server '" & objServer.DisplayName & "'!", "Failed to login server '" & objServer.DisplayName & "'!", Job.TaskID)
                 FinishJobAndRecalculate(JobID, Job, Xen.Backup.DataTool.eLastTaskStatus.Fehler)
                 Return False
             End If
@@ -336,9 +336,6 @@ Public Class cBackup
                 threadBackupThread.Priority = Xen.Backup.XENBackupSettings.TaskPriority
 
                 Try
-                    ' Backup starten
-                    threadBackupThread.Start()
-
                     ' This is assigned only when KeepSubFolder is on. CheckVersions skips the
                     ' keep-folder step only when the name is empty.
                     If Job.KeepSubFolder Then objBackup.KeepSubFolderName = Job.KeepSubFolderName
@@ -350,11 +347,19 @@ Public Class cBackup
                         ThreadingTool.TaskThreads.Add(objBackup.Guid.ToString, New ThreadInstance(threadBackupThread, objBackup))
                     End SyncLock
 
+                    ' Backup starten
+                    threadBackupThread.Start()
+
                     Return True
 
                 Catch xEx As XenAPI.Failure
                     Return False
                 Catch ex As Exception
+                    If Not threadBackupThread.IsAlive Then
+                        SyncLock ThreadingTool.TaskThreads
+                            ThreadingTool.TaskThreads.Remove(objBackup.Guid.ToString)
+                        End SyncLock
+                    End If
                     Return False
                 End Try
             Else
@@ -585,8 +590,8 @@ Public Class cBackup
                 If e.Backup.StartDate > New Date Then
                     strMailbody &= "Beginn: " & e.Backup.StartDate & vbNewLine
                     strMailbody &= "Ende  : " & EndDate & vbNewLine
-                    If Span.Hours > 0 Then
-                        strMailbody &= "Dauer : " & Span.Hours & " Stunde(n), " & Span.Minutes & " Minute(n)" & vbNewLine
+                    If Span.TotalHours >= 1 Then
+                        strMailbody &= "Dauer : " & CLng(Math.Floor(Span.TotalHours)) & " Stunde(n), " & Span.Minutes & " Minute(n)" & vbNewLine
                     Else
                         strMailbody &= "Dauer : " & Span.Minutes & " Minute(n), " & Span.Seconds & " Sekunde(n)" & vbNewLine
                     End If
@@ -633,7 +638,7 @@ Public Class cBackup
                 ' in the log entry.
                 Dim strLog As String = strMailbody
 
-                strMailbody &= vbNewLine & "Task Information" & vbNewLine
+                strLog &= vbNewLine & "Task Information" & vbNewLine
                 strLog &= "======================" & vbNewLine
                 strLog &= "JobID: " & e.Backup.JobID.ToString & vbNewLine
                 strLog &= "Task: " & Job.Displayname.ToString & vbNewLine
@@ -691,7 +696,7 @@ Public Class cBackup
                 xBackupMailer.Body = strMailbody
                 Dim strLog As String = strMailbody
 
-                strMailbody &= vbNewLine & "Task Information" & vbNewLine
+                strLog &= vbNewLine & "Task Information" & vbNewLine
                 strLog &= "======================" & vbNewLine
                 strLog &= "Task: " & Job.Displayname.ToString & vbNewLine
                 strLog &= "TaskID: " & Job.TaskID.ToString & vbNewLine
@@ -745,8 +750,8 @@ Public Class cBackup
                 Dim span As New TimeSpan(StopTime.Ticks - e.Backup.StartDate.Ticks)
                 strLog &= "Beginn: " & e.Backup.StartDate & vbNewLine
                 strLog &= "Ende  : " & StopTime & vbNewLine
-                If span.Hours > 0 Then
-                    strLog &= "Dauer : " & span.Hours & " Stunde(n), " & span.Minutes & " Minute(n)" & vbNewLine
+                If span.TotalHours >= 1 Then
+                    strLog &= "Dauer : " & CLng(Math.Floor(span.TotalHours)) & " Stunde(n), " & span.Minutes & " Minute(n)" & vbNewLine
                 Else
                     strLog &= "Dauer : " & span.Minutes & " Minute(n), " & span.Seconds & " Sekunde(n)" & vbNewLine
                 End If
@@ -1106,6 +1111,8 @@ Public Class cBackup
         Catch ex As Exception
             Logging.LogEvent(Logging.enLogState.enLogState_Error, "Backup", 99, "Fehler", "Fehler beim prüfen des Schedulers #" & TaskID & " GetTaskJob(" & intStep & ")" & vbNewLine & ex.Message, 0)
         Finally
+            If sqlDataReader IsNot Nothing AndAlso Not sqlDataReader.IsClosed Then sqlDataReader.Close()
+            If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
         End Try
         Return tmp
     End Function
