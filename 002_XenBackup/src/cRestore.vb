@@ -80,10 +80,12 @@ Public Class cRestore
                         ' stops.
                         RestoreThread.IsBackground = True
                         RestoreThread.Priority = XENBackupSettings.TaskPriority
-                        RestoreThread.Start()
                         ' The key must be Importer.Guid.ToString, because JobCompleted removes the
                         ' entry by e.TaskGuid.ToString.
-                        ThreadingTool.TaskThreads.Add(Importer.Guid.ToString, New ThreadInstance(RestoreThread, Importer))
+                        SyncLock ThreadingTool.TaskThreads
+                            ThreadingTool.TaskThreads.Add(Importer.Guid.ToString, New ThreadInstance(RestoreThread, Importer))
+                        End SyncLock
+                        RestoreThread.Start()
                         ReturnValue = True
 
                         ' With SingleTask = 1 only one import is started per pass, and the
@@ -246,8 +248,8 @@ JumpOut:
                     LogMessage &= "Beginn: " & CType(e.Restore.StartDate, String) & vbCrLf
                     LogMessage &= "Ende  : " & CType(EndDate, String) & vbCrLf
 
-                    If timespan.Hours > 0 Then
-                        LogMessage &= "Dauer : " & timespan.Hours & " Stunde(n), " & timespan.Minutes & " Minute(n)" & vbCrLf
+                    If timespan.TotalHours >= 1 Then
+                        LogMessage &= "Dauer : " & CLng(Math.Floor(timespan.TotalHours)) & " Stunde(n), " & timespan.Minutes & " Minute(n)" & vbCrLf
                     Else
                         LogMessage &= "Dauer : " & timespan.Minutes & " Minute(n), " & timespan.Seconds & " Sekunde(n)" & vbCrLf
                     End If
@@ -347,8 +349,8 @@ JumpOut:
                     BodyMessage &= "Beginn: " & CType(e.Restore.StartDate, String) & vbCrLf
                     BodyMessage &= "Ende  : " & CType(Enddate, String) & vbCrLf
 
-                    If timespan.Hours > 0 Then
-                        BodyMessage &= "Dauer : " & timespan.Hours & " Stunde(n), " & timespan.Minutes & " Minute(n)" & vbCrLf
+                    If timespan.TotalHours >= 1 Then
+                        BodyMessage &= "Dauer : " & CLng(Math.Floor(timespan.TotalHours)) & " Stunde(n), " & timespan.Minutes & " Minute(n)" & vbCrLf
                     Else
                         BodyMessage &= "Dauer : " & timespan.Minutes & " Minute(n), " & timespan.Seconds & " Sekunde(n)" & vbCrLf
                     End If
