@@ -104,4 +104,35 @@ Public Class XenServerTests
         Dim Entry = Assert.Single(TarEntries(Assert.Single(Directory.GetFiles(Folder, "*_db01.meta"))))
         Assert.Equal("db01", OvaVM(Entry, "name_label"))
     End Sub
+
+    ' A backup cancelled as soon as it starts reports the cancel and leaves no file behind.
+    <Fact>
+    Public Sub BackupCancelledAtItsStartLeavesNoFile()
+        Dim Xen As XENServer = Login()
+        Assert.True(Xen.Login())
+        Dim Machine As XENMachine = Xen.GetMachines(False).Cast(Of XENMachine).Single(Function(m) m.DisplayName = "web01")
+        Dim Job As New XENBackup(Xen, Machine, XENBackup.eXenBackupType.VMBackupComplete) With {.ExportPath = Folder}
+        Dim Done As XENBackup.BackupCompletedEventArgs = Nothing
+        AddHandler Job.BackupStarted, Sub(s, e) Job.CancelBackup()
+        AddHandler Job.BackupCompleted, Sub(s, e) Done = e
+        Job.StartBackup()
+        Assert.True(Done.Cancel)
+        Assert.Empty(Directory.GetFiles(Folder))
+    End Sub
+
+    ' A "/" in the VM name becomes "_" in the file name, so the file lands in the target folder.
+    <Fact>
+    Public Sub BackupOfAVMWithASlashInItsNameLeavesOneFileInTheFolder()
+        Dim Xen As XENServer = Login()
+        Assert.True(Xen.Login())
+        Dim VM As String = XenAPI.VM.get_by_uuid(Xen.Session, Xen.GetMachines(False).Cast(Of XENMachine).Single(Function(m) m.DisplayName = "test01").UUID)
+        XenAPI.VM.set_name_label(Xen.Session, VM, "a/b")
+        Try
+            Backup("a/b", XENBackup.eXenBackupType.VMBackupComplete)
+            Assert.Single(Directory.GetFiles(Folder, "*_a_b.xva"))
+            Assert.Single(Directory.GetFileSystemEntries(Folder))
+        Finally
+            XenAPI.VM.set_name_label(Xen.Session, VM, "test01")
+        End Try
+    End Sub
 End Class

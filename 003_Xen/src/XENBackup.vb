@@ -227,7 +227,8 @@ Public Class XENBackup
     Public Function Logon() As Boolean
         Try
             If Not Me.Server.LoggedIn Then Me.Server.Login()
-            Return Me.Server.LoggedIn
+            Me.m_IsLoggedOn = Me.Server.LoggedIn
+            Return Me.m_IsLoggedOn
         Catch ex As Exception
             Return False
         End Try
@@ -384,13 +385,16 @@ Public Class XENBackup
                             SnapShotRef = XenAPI.VM.snapshot(Server.Session, VMUUID, Machine.DisplayName)
                         Catch ex1 As XenAPI.Failure
                             RaiseEvent BackupException(Me, New XENBackupException(DisplayToolCommon.FormatXENError(ex1), Me, ex1.ShortMessage))
+                            DestroyTaskQuietly(XenTask)
                             Return False
                         Catch ex2 As Exception
                             RaiseEvent BackupException(Me, New XENBackupException(ex2.Message, Me, "Backup error: SYSTEM_EXCEPTION"))
+                            DestroyTaskQuietly(XenTask)
                             Return False
                         End Try
                         ' The export URL addresses the VM by uuid, not by opaque ref, so the
                         ' snapshot's uuid is looked up here.
+                        Try
                         snapShotUUID = XenAPI.VM.get_uuid(Server.Session, SnapShotRef).ToString
 
                         f_Notes = XenAPI.VM.get_name_description(Server.Session, SnapShotRef)
@@ -431,6 +435,11 @@ Public Class XENBackup
                         ' XenServer snapshots carry is_a_template. It is cleared here, before the
                         ' export starts.
                         XenAPI.VM.set_is_a_template(Server.Session, SnapShotRef, False)
+                        Catch exPrep As Exception
+                            DestroyTaskQuietly(XenTask)
+                            DestroySnapshot(SnapShotRef)
+                            Throw
+                        End Try
 
                         '-- The complete Export/Download Process starts here
                         Dim ExportURI As String = Server.Session.Url & "/export?session_id=" & Server.Session.uuid & "&task_id=" & XenTask.opaque_ref & "&uuid=" & snapShotUUID
@@ -541,8 +550,7 @@ Public Class XENBackup
                             Me._CurrentXenTaskID = XenTask.opaque_ref
                             Me.Exporter.UUID = Me.Machine.UUID
 
-                            Exporter.StartDownload(ExportURI, IO.Path.Combine(Me.ExportPath, FullExportFileName), False)
-                            SuccessDownload = True
+                            SuccessDownload = Exporter.StartDownload(ExportURI, IO.Path.Combine(Me.ExportPath, FullExportFileName), False)
 
                             '-- End of Complete Export/Download Process
                         Catch AbortException As System.Threading.ThreadAbortException
@@ -609,6 +617,7 @@ Public Class XENBackup
         Finally
             Me.IsAlive = False
         End Try
+        Return SuccessDownload
     End Function
 
     Private Function StartBackup_PoolMeta(ByVal FullExportFileName As String) As Boolean
@@ -659,8 +668,7 @@ Public Class XENBackup
                 Me.Exporter.ReadTimeOut = 60000
                 Me.Exporter.WriteTimeOut = 60000
                 Me.Exporter.AllowTimeOut = True
-                Me.Exporter.StartDownload(ExportURI, IO.Path.Combine(Me.ExportPath, FullExportFileName), False)
-                SuccessDownload = True
+                SuccessDownload = Me.Exporter.StartDownload(ExportURI, IO.Path.Combine(Me.ExportPath, FullExportFileName), False)
 
                 '-- End of Complete Export/Download Process
             Catch AbortException As System.Threading.ThreadAbortException
@@ -724,6 +732,7 @@ Public Class XENBackup
         Finally
             Me.IsAlive = False
         End Try
+        Return SuccessDownload
 
     End Function
 
@@ -760,8 +769,7 @@ Public Class XENBackup
                 Me.Exporter.ReadTimeOut = 10000
                 Me.Exporter.WriteTimeOut = 10000
                 Me.Exporter.AllowTimeOut = True
-                Me.Exporter.StartDownload(ExportURI, IO.Path.Combine(Me.ExportPath, FullExportFileName), False)
-                SuccessDownload = True
+                SuccessDownload = Me.Exporter.StartDownload(ExportURI, IO.Path.Combine(Me.ExportPath, FullExportFileName), False)
 
                 '-- End of Complete Export/Download Process
             Catch AbortException As System.Threading.ThreadAbortException
@@ -819,6 +827,7 @@ Public Class XENBackup
         Finally
             Me.IsAlive = False
         End Try
+        Return SuccessDownload
 
     End Function
 
@@ -858,6 +867,13 @@ Public Class XENBackup
             RaiseEvent DebugMessage(Me, " > Snapshot entfernen nicht möglich: " & ex.Message)
         Catch ex As Exception
             RaiseEvent DebugMessage(Me, " > Snapshot entfernen nicht möglich: " & ex.Message)
+        End Try
+    End Sub
+
+    Private Sub DestroyTaskQuietly(ByVal XenTask As XenRef(Of XenAPI.Task))
+        Try
+            If Not XenTask Is Nothing Then XenAPI.Task.destroy(Server.Session, XenTask)
+        Catch ex As Exception
         End Try
     End Sub
 
@@ -901,6 +917,8 @@ Public Class XENBackup
                 End If
             Next
         End If
+        f_Out = Replace(f_Out, "/", "_")
+        f_Out = Replace(f_Out, "\", "_")
         ' GetInvalidPathChars does not include ':', '?' or '*', so they are handled here. ':'
         ' becomes '_', and the others are removed.
         f_Out = Replace(f_Out, ":", "_")
@@ -1211,7 +1229,7 @@ Public Class XENBackup
     ''' </summary>
     Private Sub Exporter_Downloading(ByVal BytesReceived As Int64, ByVal SavedSize As Int64) Handles Exporter.Downloading
         Dim f_Percent As Int32
-        If Machine.DiskSize > 0 Then
+        If Not Machine Is Nothing AndAlso Machine.DiskSize > 0 Then
             f_Percent = Math.Round((BytesReceived / Machine.DiskSize) * 100)
         Else
             f_Percent = 0
@@ -1229,7 +1247,7 @@ Public Class XENBackup
         Arg.Duration = FileDur
         ' Rate is bytes so far divided by elapsed seconds. For example, 300 MB after 60 s gives 5
         ' MB per second.
-        Arg.BytesPerSecond = BytesReceived / FileDur.TotalSeconds
+        If FileDur.TotalSeconds > 0 Then Arg.BytesPerSecond = BytesReceived / FileDur.TotalSeconds
 
         If Exporter.Compress Then
             Arg.StatusText = DisplayToolCommon.ConvertBytes(SavedSize) & " (" & DisplayToolCommon.GetMBSec(FileDur, BytesReceived) & ")"
