@@ -4,7 +4,7 @@ Imports System.IO
 
 ''' <summary>
 ''' Streams one export from the host into OutputFileName. Data goes to a ".tmp" file first, which is
-''' renamed on success and deleted on failure.
+''' renamed on success and deleted on failure, except that a failed rename keeps it.
 ''' </summary>
 Public Class XENExporter
     Private _VirtualMode As Boolean
@@ -34,6 +34,8 @@ Public Class XENExporter
     Private m_Compress As Boolean = False
     Private _Session As Session
     Public WaitForEndString As String = String.Empty
+    Private _CloseError As System.Exception
+    Private _OpenError As System.Exception
 
     Property UUID() As String
         Get
@@ -175,6 +177,8 @@ Public Class XENExporter
 
         Dim swThroughput As Stopwatch = New Stopwatch()
         swThroughput.Start()
+        Dim httpStream As Stream = Nothing
+        Dim reader As BinaryReader = Nothing
 
         Try
 
@@ -187,14 +191,14 @@ Public Class XENExporter
 
             Dim proxy As WebProxy = Nothing
 
-            Dim httpStream As Stream = XenAPI.HTTP.GET(New Uri(url), proxy, 10000)
+            httpStream = XenAPI.HTTP.GET(New Uri(url), proxy, 10000)
 
             XMLInfo = String.Empty
 
             ' Stream timeouts are in milliseconds. The default 999999999 is about 11.6 days.
             httpStream.ReadTimeout = Me.ReadTimeOut
             httpStream.WriteTimeout = Me.WriteTimeOut
-            Dim reader As BinaryReader = New BinaryReader(httpStream)
+            reader = New BinaryReader(httpStream)
             ' Daten laden
 
             If CreateOutputStream() Then
@@ -292,8 +296,9 @@ Public Class XENExporter
 
 
                 End While
-                If Not Cancel Then Erg = True
+                If Cancel Then Erg = False
             Else
+                _Reason = _OpenError
                 Erg = False
             End If
 
@@ -329,20 +334,41 @@ Public Class XENExporter
                 End If
             End If
 
+            Try
+                If Not reader Is Nothing Then
+                    reader.Close()
+                ElseIf Not httpStream Is Nothing Then
+                    httpStream.Close()
+                End If
+            Catch ex As System.Exception
+            End Try
+
             ' The stream must be closed before the rename or delete. Passing Not Erg skips ova.xml
             ' and Finish on failure.
-            If Not OutputFileName = String.Empty Then DownloadFileStreamClose(Not Erg)
+            If Not OutputFileName = String.Empty Then
+                DownloadFileStreamClose(Not Erg)
+                If Erg AndAlso Not _CloseError Is Nothing Then
+                    _Reason = _CloseError
+                    Erg = False
+                End If
+            End If
 
             If Erg = True Then
                 Try
-                    ' Errors from Rename, such as an existing target, are swallowed, and the
+                    ' Errors from Rename, such as an existing target, fail the download, and the
                     ' ".tmp" file stays in place.
                     If System.IO.File.Exists(TargetFileName & ".tmp") = True Then
                         Rename(TargetFileName & ".tmp", TargetFileName)
                     End If
                 Catch ex As System.Exception
+                    _Reason = ex
+                    Erg = False
                 End Try
-                RaiseEvent DownloadDone(TargetFileName)
+                If Erg Then
+                    RaiseEvent DownloadDone(TargetFileName)
+                Else
+                    RaiseEvent DownloadCancel(Erg, _Reason)
+                End If
             Else
                 Try
                     If System.IO.File.Exists(TargetFileName & ".tmp") Then
@@ -363,6 +389,7 @@ Public Class XENExporter
     ''' and ova.xml is added only on close.
     ''' </summary>
     Private Function CreateOutputStream() As Boolean
+        _OpenError = Nothing
         Try
             If Me.Compress Then
                 ZipOutputStream = New ICSharpCode.SharpZipLib.Zip.ZipOutputStream(System.IO.File.Create(OutputFileName & ".tmp"))
@@ -382,7 +409,8 @@ Public Class XENExporter
             End If
 
         Catch ex As Exception
-            _StreamOpened = True
+            _StreamOpened = False
+            _OpenError = ex
         Finally
 
         End Try
@@ -394,6 +422,7 @@ Public Class XENExporter
     ''' call does nothing.
     ''' </summary>
     Friend Sub DownloadFileStreamClose(ByVal Abort As Boolean)
+        _CloseError = Nothing
         Try
             If _StreamOpened Then
 
@@ -431,7 +460,7 @@ Public Class XENExporter
 
             End If
         Catch ex As Exception
-
+            _CloseError = ex
         Finally
             _StreamOpened = False
         End Try
