@@ -361,11 +361,11 @@ Public Class DataTool
     Public Function LoadServers() As List(Of XENServer)
         Dim result As New List(Of XENServer)
         Try
-            Dim cmd As New SQLiteCommand("SELECT * FROM SERVERS ORDER BY DisplayName, ServerName", Cnn)
+            Using cmd As New SQLiteCommand("SELECT * FROM SERVERS ORDER BY DisplayName, ServerName", Cnn)
             If (Cnn.State <> ConnectionState.Open) Then
                 Cnn.Open()
             End If
-            Dim reader As SQLiteDataReader = cmd.ExecuteReader()
+            Using reader As SQLiteDataReader = cmd.ExecuteReader()
             If reader.HasRows Then
                 While (reader.Read())
                     Dim itemValue As XENServer = New XENServer()
@@ -383,7 +383,9 @@ Public Class DataTool
                 End While
             End If
             reader.Close()
+            End Using
             cmd.Dispose()
+            End Using
         Catch ex As Exception
         End Try
         Return result
@@ -1063,12 +1065,12 @@ Public Class DataTool
         Dim ResultValue As XENServer = Nothing
 
         Try
-            Dim cmd As New SQLiteCommand("SELECT * FROM SERVERS WHERE ID=?", Cnn)
+            Using cmd As New SQLiteCommand("SELECT * FROM SERVERS WHERE ID=?", Cnn)
             cmd.Parameters.Add("ServerID", DbType.Int32).Value = ServerID
             If (Cnn.State <> ConnectionState.Open) Then
                 Cnn.Open()
             End If
-            Dim reader As SQLiteDataReader = cmd.ExecuteReader()
+            Using reader As SQLiteDataReader = cmd.ExecuteReader()
             If reader.HasRows Then
                 While reader.Read()
                     Dim itemValue As XENServer = New XENServer()
@@ -1087,7 +1089,9 @@ Public Class DataTool
                 ResultValue = Nothing
             End If
             reader.Close()
+            End Using
             cmd.Dispose()
+            End Using
         Catch ex As Exception
 
         End Try
