@@ -64,7 +64,7 @@ Namespace Xen.Backup
             Get
                 Dim InvalidChar As Char
                 Dim FolderName As String = Name
-                For Each InvalidChar In IO.Path.GetInvalidPathChars()
+                For Each InvalidChar In IO.Path.GetInvalidFileNameChars()
                     FolderName = FolderName.Replace(InvalidChar.ToString, "_")
                 Next
                 Return FolderName
@@ -97,6 +97,7 @@ Namespace Xen.Backup
         End Function
 
         Public Shared Function GetMBSec(ByVal TSpan As TimeSpan, ByVal LoadedBytes As Long) As String
+            If TSpan.TotalSeconds <= 0 Then Return ConvertBytes(0) & "/sec"
             Dim Speed As Long = CLng(LoadedBytes / TSpan.TotalSeconds)
             Return ConvertBytes(Speed) & "/sec"
         End Function
