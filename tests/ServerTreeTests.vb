@@ -85,8 +85,18 @@ Public Class ServerTreeTests
     <Fact>
     Public Sub LoginWithAWrongPasswordFails()
         Dim Node As New XENBrowser.XenServerNode(New XENServer("127.0.0.1", Server.Port, StandInServer.User, "falsch"))
-        Assert.False(Node.Login(False))
+        Dim Shown As New List(Of String)
+        Using T As New Windows.Forms.Timer With {.Interval = 300}
+            AddHandler T.Tick, Sub()
+                                   For Each F In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Visible).ToList()
+                                       Shown.Add(F.Text) : F.Close()
+                                   Next
+                               End Sub
+            T.Start()
+            Assert.False(Node.Login(False))
+        End Using
         Assert.False(Node.LoggedIn)
+        Assert.Equal({"Verbindung fehlgeschlagen"}, Shown)
     End Sub
 
     <Fact>

@@ -50,6 +50,7 @@ Namespace Xen.Backup
           Return New XENMachines(Me, LoadTemplates)
         End If
       Catch ex As Exception
+        Throw
       End Try
 
       Return Nothing
@@ -111,6 +112,10 @@ Namespace Xen.Backup
                   ConPhase += 1
                   _Session = New Session(ServerName, ServerPort)
                   Continue Do
+                Case Else
+                  If Interactive Then
+                    DisplayToolCommon.ShowXenError(ex, "Verbindung fehlgeschlagen")
+                  End If
               End Select
             Catch
               If Interactive Then
@@ -314,6 +319,7 @@ Namespace Xen.Backup
             Exit For
           End If
         Else
+          Result = False
           Exit For
         End If
       Next
