@@ -140,6 +140,12 @@ Public Class XenEventManager
                             Session = Nothing
                             Exit While
                         Case Else
+                            Try
+                                [Event].unregister(Session, al)
+                                Session.logout()
+                            Catch logoutEx As Exception
+
+                            End Try
                             Session = Nothing
                             Exit While
                     End Select
@@ -152,7 +158,17 @@ Public Class XenEventManager
                             Exit While
                         Case Net.WebExceptionStatus.Timeout
                             [Event].unregister(Session, al)
-                            MainApp.XenDataTool.GetServerInfo(ServerID).NewSession(0)
+                            ' NewSession returns Nothing when the login fails; the old session is
+                            ' then kept.
+                            Dim FreshSession As Session = MainApp.XenDataTool.GetServerInfo(ServerID).NewSession(0)
+                            If FreshSession IsNot Nothing Then
+                                Try
+                                    Session.logout()
+                                Catch logoutEx As Exception
+
+                                End Try
+                                Session = FreshSession
+                            End If
                             [Event].register(Session, al)
 
                     End Select
