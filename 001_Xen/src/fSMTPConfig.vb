@@ -67,8 +67,9 @@ Public Class fSMTPConfig
         Me.SaveData()
         Dim x As New Xen.Backup.MailSytem.XENBackupMail("XenBackup Testnachricht")
         x.Body = "Dies ist ein Test!"
-        x.Send()
+        Dim Sent As Boolean = x.Send()
         Cursor.Current = Cursors.Default
+        If Not Sent Then MsgBox("Die Testnachricht konnte nicht gesendet werden.", MsgBoxStyle.Critical)
     End Sub
 
     Private Sub btnEinmal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
