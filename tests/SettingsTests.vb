@@ -1,4 +1,4 @@
-' Issue 14: the general settings round trip, the service's database switch and the update check's
+' The general settings round trip, the service's database switch and the update check's
 ' version compare. GUI members are Friend, so they are reached through reflection.
 Public Class SettingsTests
     Implements IDisposable

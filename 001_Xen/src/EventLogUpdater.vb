@@ -149,7 +149,7 @@ Public Class EventLogUpdater
                         End If
 
                     Else
-                        ' get eventname from log (fixes issue #178)
+                        ' get eventname from log
                         EventText = DataReader("EventName").ToString
                     End If
 
