@@ -254,28 +254,28 @@ Partial Public Class fMain
     Private Sub ButtonItem18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonItem18.Click
         Dim ServiceControl As New XenBackupController(False)
         Try
-        If ServiceControl.Connect Then
+            If ServiceControl.Connect Then
 
-            Dim success As Integer = 0
-            Dim stw As New Stopwatch
-            ' The measured time covers all 100 round trips, including ones that did not succeed.
-            stw.Start()
-            For i As Integer = 1 To 100
-                Dim ret As String = String.Empty
-                ' A False return from ExecuteCommandStr is neither counted nor thrown. Only an
-                ' answer other than "PONG" stops the loop with an exception.
-                If ServiceControl.ExecuteCommandStr("PING", ret) Then
-                    If ret = "PONG" Then
-                        success += 1
-                    Else
-                        Throw New Exception("Der Dienst hat nach " & success & " erfolgreichen Versuchen nicht mehr reagiert.")
+                Dim success As Integer = 0
+                Dim stw As New Stopwatch
+                ' The measured time covers all 100 round trips, including ones that did not succeed.
+                stw.Start()
+                For i As Integer = 1 To 100
+                    Dim ret As String = String.Empty
+                    ' A False return from ExecuteCommandStr is neither counted nor thrown. Only an
+                    ' answer other than "PONG" stops the loop with an exception.
+                    If ServiceControl.ExecuteCommandStr("PING", ret) Then
+                        If ret = "PONG" Then
+                            success += 1
+                        Else
+                            Throw New Exception("Der Dienst hat nach " & success & " erfolgreichen Versuchen nicht mehr reagiert.")
+                        End If
+
                     End If
-
-                End If
-            Next
-            stw.Stop()
-            MessageBox.Show("Reaktionszeit für 100 Versuche:" & vbNewLine & Math.Round(stw.Elapsed.TotalSeconds, 2) & " Sekunde/n.", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
-        End If
+                Next
+                stw.Stop()
+                MessageBox.Show("Reaktionszeit für 100 Versuche:" & vbNewLine & Math.Round(stw.Elapsed.TotalSeconds, 2) & " Sekunde/n.", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
         Finally
         ' Disconnect runs even when Connect failed. This local controller hides the form's
         ' ServiceControl field.
@@ -342,22 +342,22 @@ Partial Public Class fMain
 
             If bFound Then
                 Using FS As New IO.FileStream("F:\testova.xml", IO.FileMode.Create)
-                Dim size As Integer = 2048
-                ' In VB this declares indices 0 to size, giving a 2049-byte buffer. Read is passed
-                ' the full length.
-                Dim data(size) As Byte
+                    Dim size As Integer = 2048
+                    ' In VB this declares indices 0 to size, giving a 2049-byte buffer. Read is passed
+                    ' the full length.
+                    Dim data(size) As Byte
 
-                While True
-                    size = inStream.Read(data, 0, data.Length)
-                    If size > 0 Then
-                        FS.Write(data, 0, size)
-                    Else
-                        Exit While
-                    End If
-                End While
-                FS.Flush()
-                FS.Close()
-                FS.Dispose()
+                    While True
+                        size = inStream.Read(data, 0, data.Length)
+                        If size > 0 Then
+                            FS.Write(data, 0, size)
+                        Else
+                            Exit While
+                        End If
+                    End While
+                    FS.Flush()
+                    FS.Close()
+                    FS.Dispose()
                 End Using
             End If
 
@@ -521,13 +521,13 @@ Partial Public Class fMain
     End Sub
     Public Shared Function PDFViewerAvailable() As Boolean
         Using pdfApplications As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(".pdf")
-        ' Only the presence of the .pdf key is tested, not whether a program is registered under
-        ' it.
-        If pdfApplications Is Nothing Then
-            Return False
-        Else
-            Return True
-        End If
+            ' Only the presence of the .pdf key is tested, not whether a program is registered under
+            ' it.
+            If pdfApplications Is Nothing Then
+                Return False
+            Else
+                Return True
+            End If
         End Using
 
     End Function

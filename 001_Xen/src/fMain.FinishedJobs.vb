@@ -129,16 +129,16 @@ Partial Public Class fMain
         Try
 
             Using Cmd_Sel As New SQLiteCommand("SELECT * FROM Jobs WHERE ID=?", XenDataTool.Connection)
-            Cmd_Sel.Parameters.Add("ID", DbType.Int32).Value = JobID
-            If XenDataTool.Connection.State <> ConnectionState.Open Then XenDataTool.Connection.Open()
-            Using Reader As SQLiteDataReader = Cmd_Sel.ExecuteReader
-            If Reader.HasRows Then
-                If Reader.Read Then
-                    GetJobType = Reader("JobType")
-                End If
-            End If
-            Reader.Close()
-            End Using
+                Cmd_Sel.Parameters.Add("ID", DbType.Int32).Value = JobID
+                If XenDataTool.Connection.State <> ConnectionState.Open Then XenDataTool.Connection.Open()
+                Using Reader As SQLiteDataReader = Cmd_Sel.ExecuteReader
+                    If Reader.HasRows Then
+                        If Reader.Read Then
+                            GetJobType = Reader("JobType")
+                        End If
+                    End If
+                    Reader.Close()
+                End Using
             End Using
         Catch ex As Exception
 
@@ -355,36 +355,36 @@ Partial Public Class fMain
         Dim Job_ID As Integer = CInt(DgvJobsDone.SelectedRows(0).Tag)
         Try
             Using Cmd_LetzteTasks As New SQLiteCommand
-            Cmd_LetzteTasks.Connection = XenDataTool.Connection
-            ' Job_ID is an Integer, so the concatenated SQL holds only a number.
-            Dim Row As DataRow = XenDataTool.GetDataRow("SELECT * FROM Jobs WHERE ID=" & Job_ID)
-            For Each Column As DataColumn In Row.Table.Columns
-                Select Case Column.ColumnName.ToLower
-                    ' ID is left out so the insert gets a new ID instead of duplicating the old
-                    ' one.
-                    Case "id"
+                Cmd_LetzteTasks.Connection = XenDataTool.Connection
+                ' Job_ID is an Integer, so the concatenated SQL holds only a number.
+                Dim Row As DataRow = XenDataTool.GetDataRow("SELECT * FROM Jobs WHERE ID=" & Job_ID)
+                For Each Column As DataColumn In Row.Table.Columns
+                    Select Case Column.ColumnName.ToLower
+                        ' ID is left out so the insert gets a new ID instead of duplicating the old
+                        ' one.
+                        Case "id"
 
-                    Case Else
-                        ' Parameters are named after the columns, and Build_SQL_INSERT_Command
-                        ' builds the insert from these parameters.
-                        Cmd_LetzteTasks.Parameters.AddWithValue(Column.ColumnName, Row(Column.ColumnName))
-                End Select
-            Next
-            ' The Jobs table must have the columns JobStatus, StartDatum and EndDatum. Otherwise
-            ' the lookup throws and the handler shows the error.
-            ' Planned, the status the service's cRestore picks up.
-            Cmd_LetzteTasks.Parameters("JobStatus").Value = DataTool.eJobStatus.Waiting
+                        Case Else
+                            ' Parameters are named after the columns, and Build_SQL_INSERT_Command
+                            ' builds the insert from these parameters.
+                            Cmd_LetzteTasks.Parameters.AddWithValue(Column.ColumnName, Row(Column.ColumnName))
+                    End Select
+                Next
+                ' The Jobs table must have the columns JobStatus, StartDatum and EndDatum. Otherwise
+                ' the lookup throws and the handler shows the error.
+                ' Planned, the status the service's cRestore picks up.
+                Cmd_LetzteTasks.Parameters("JobStatus").Value = DataTool.eJobStatus.Waiting
 
-            ' The start time is set to one minute before now, and the end time is cleared.
-            Cmd_LetzteTasks.Parameters("StartDatum").Value = CDate(Now()).AddMinutes(-1)
-            Cmd_LetzteTasks.Parameters("EndDatum").Value = DBNull.Value
+                ' The start time is set to one minute before now, and the end time is cleared.
+                Cmd_LetzteTasks.Parameters("StartDatum").Value = CDate(Now()).AddMinutes(-1)
+                Cmd_LetzteTasks.Parameters("EndDatum").Value = DBNull.Value
 
-            Cmd_LetzteTasks.CommandText = XenDataTool.Build_SQL_INSERT_Command("Jobs", Cmd_LetzteTasks.Parameters)
-            If XenDataTool.Connection.State <> ConnectionState.Open Then XenDataTool.Connection.Open()
-            If Cmd_LetzteTasks.ExecuteNonQuery > 0 Then
+                Cmd_LetzteTasks.CommandText = XenDataTool.Build_SQL_INSERT_Command("Jobs", Cmd_LetzteTasks.Parameters)
+                If XenDataTool.Connection.State <> ConnectionState.Open Then XenDataTool.Connection.Open()
+                If Cmd_LetzteTasks.ExecuteNonQuery > 0 Then
 
-            End If
-            Cmd_LetzteTasks.Dispose()
+                End If
+                Cmd_LetzteTasks.Dispose()
             End Using
             If Not ServiceControl Is Nothing Then ServiceControl.RunScheduler()
 
@@ -410,17 +410,17 @@ Partial Public Class fMain
                 Exit Sub
             End If
             Using Cmd_Sel As New SQLiteCommand("SELECT * FROM Jobs WHERE ID=?", XenDataTool.Connection)
-            Cmd_Sel.Parameters.Add("ID", DbType.Int32).Value = JobID
-            If XenDataTool.Connection.State <> ConnectionState.Open Then XenDataTool.Connection.Open()
-            Using Reader As SQLiteDataReader = Cmd_Sel.ExecuteReader(CommandBehavior.SingleResult)
-            If Reader.HasRows Then
-                If Reader.Read Then
-                    ServerID = Reader("ServerID")
-                End If
-            End If
-            Reader.Close()
-            End Using
-            Cmd_Sel.Dispose()
+                Cmd_Sel.Parameters.Add("ID", DbType.Int32).Value = JobID
+                If XenDataTool.Connection.State <> ConnectionState.Open Then XenDataTool.Connection.Open()
+                Using Reader As SQLiteDataReader = Cmd_Sel.ExecuteReader(CommandBehavior.SingleResult)
+                    If Reader.HasRows Then
+                        If Reader.Read Then
+                            ServerID = Reader("ServerID")
+                        End If
+                    End If
+                    Reader.Close()
+                End Using
+                Cmd_Sel.Dispose()
             End Using
 
             ' A ServerID of 0, meaning no job row or no stored server, ends without any message.

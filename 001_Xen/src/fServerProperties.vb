@@ -269,21 +269,21 @@ Public Class fServerProperties
                     Dim Item As DevComponents.DotNetBar.ButtonItem = TryCast(ItemPanelTasks.Items(i), DevComponents.DotNetBar.ButtonItem)
                     If Not Item Is Nothing Then
                         Try
-                        Dim XenTask As XenAPI.Task = XenAPI.Task.get_record(Server.Session, Item.Tag)
-                        If Not XenTask Is Nothing Then
-                            ' The match is case-insensitive against the whole rendered text
-                            ' (label, progress, status, finished), so "xenbackup" anywhere in it
-                            ' qualifies.
-                            If Item.Text.ToLower.Contains("xenbackup") Then
-                                Select Case XenTask.status
-                                    Case task_status_type.pending
-                                        XenAPI.Task.cancel(Server.Session, Item.Tag)
-                                End Select
-                                XenAPI.Task.destroy(Server.Session, Item.Tag)
-                                ItemPanelTasks.Items.Remove(Item)
-                                ItemPanelTasks.RecalcLayout()
+                            Dim XenTask As XenAPI.Task = XenAPI.Task.get_record(Server.Session, Item.Tag)
+                            If Not XenTask Is Nothing Then
+                                ' The match is case-insensitive against the whole rendered text
+                                ' (label, progress, status, finished), so "xenbackup" anywhere in it
+                                ' qualifies.
+                                If Item.Text.ToLower.Contains("xenbackup") Then
+                                    Select Case XenTask.status
+                                        Case task_status_type.pending
+                                            XenAPI.Task.cancel(Server.Session, Item.Tag)
+                                    End Select
+                                    XenAPI.Task.destroy(Server.Session, Item.Tag)
+                                    ItemPanelTasks.Items.Remove(Item)
+                                    ItemPanelTasks.RecalcLayout()
+                                End If
                             End If
-                        End If
                         Catch ex As Exception
                             MsgBox(ex.Message, MsgBoxStyle.Critical, Server.DisplayName)
                         End Try

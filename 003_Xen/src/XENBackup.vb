@@ -395,46 +395,46 @@ Public Class XENBackup
                         ' The export URL addresses the VM by uuid, not by opaque ref, so the
                         ' snapshot's uuid is looked up here.
                         Try
-                        snapShotUUID = XenAPI.VM.get_uuid(Server.Session, SnapShotRef).ToString
+                            snapShotUUID = XenAPI.VM.get_uuid(Server.Session, SnapShotRef).ToString
 
-                        f_Notes = XenAPI.VM.get_name_description(Server.Session, SnapShotRef)
-                        ' Any existing description is kept, and the creation note is appended on a
-                        ' new line.
-                        If f_Notes <> String.Empty Then
-                            f_Notes &= vbCrLf & "Created " & Format(Date.Today.Date, "yyyy-MM-dd") & " by Evrolor XenBackup " & My.Application.Info.Version.ToString
-                        Else
-                            f_Notes = "Created " & Format(Date.Today.Date, "yyyy-MM-dd") & " by Evrolor XenBackup " & My.Application.Info.Version.ToString
-                        End If
+                            f_Notes = XenAPI.VM.get_name_description(Server.Session, SnapShotRef)
+                            ' Any existing description is kept, and the creation note is appended on a
+                            ' new line.
+                            If f_Notes <> String.Empty Then
+                                f_Notes &= vbCrLf & "Created " & Format(Date.Today.Date, "yyyy-MM-dd") & " by Evrolor XenBackup " & My.Application.Info.Version.ToString
+                            Else
+                                f_Notes = "Created " & Format(Date.Today.Date, "yyyy-MM-dd") & " by Evrolor XenBackup " & My.Application.Info.Version.ToString
+                            End If
 
-                        XenAPI.VM.set_name_description(Server.Session, SnapShotRef, f_Notes)
+                            XenAPI.VM.set_name_description(Server.Session, SnapShotRef, f_Notes)
 
-                        XenAPI.VM.add_tags(Server.Session, SnapShotRef, "Snapshot of " & Machine.DisplayName & " created on " & Date.Now.ToString)
+                            XenAPI.VM.add_tags(Server.Session, SnapShotRef, "Snapshot of " & Machine.DisplayName & " created on " & Date.Now.ToString)
 
-                        '-- tag all disks of the snapshot
+                            '-- tag all disks of the snapshot
 
-                        Dim vbds As List(Of XenRef(Of XenAPI.VBD)) = XenAPI.VM.get_VBDs(Server.Session, SnapShotRef.opaque_ref)
-                        RaiseEvent DebugMessage(Me, " > entferne " & vbds.Count & " VDIs (snapshot)...")
-                        For ctr As Int32 = 0 To vbds.Count - 1
-                            Try
-                                Dim vdi_ref As XenRef(Of XenAPI.VDI) = XenAPI.VBD.get_VDI(Server.Session, vbds(ctr).opaque_ref)
-                                ' "OpaqueRef:NULL" is the XenAPI null reference. It appears for a
-                                ' VBD with no disk, such as an empty CD drive. A failure on one
-                                ' disk is swallowed so the remaining disks are still tagged.
-                                If vdi_ref.opaque_ref <> "OpaqueRef:NULL" Then
-                                    XenAPI.VDI.set_name_description(Server.Session, vdi_ref, f_Notes)
-                                    XenAPI.VDI.add_tags(Server.Session, vdi_ref, "Snapshot of " & Machine.DisplayName & " created on " & Date.Now.ToString)
-                                End If
-                            Catch ex As Exception
+                            Dim vbds As List(Of XenRef(Of XenAPI.VBD)) = XenAPI.VM.get_VBDs(Server.Session, SnapShotRef.opaque_ref)
+                            RaiseEvent DebugMessage(Me, " > entferne " & vbds.Count & " VDIs (snapshot)...")
+                            For ctr As Int32 = 0 To vbds.Count - 1
+                                Try
+                                    Dim vdi_ref As XenRef(Of XenAPI.VDI) = XenAPI.VBD.get_VDI(Server.Session, vbds(ctr).opaque_ref)
+                                    ' "OpaqueRef:NULL" is the XenAPI null reference. It appears for a
+                                    ' VBD with no disk, such as an empty CD drive. A failure on one
+                                    ' disk is swallowed so the remaining disks are still tagged.
+                                    If vdi_ref.opaque_ref <> "OpaqueRef:NULL" Then
+                                        XenAPI.VDI.set_name_description(Server.Session, vdi_ref, f_Notes)
+                                        XenAPI.VDI.add_tags(Server.Session, vdi_ref, "Snapshot of " & Machine.DisplayName & " created on " & Date.Now.ToString)
+                                    End If
+                                Catch ex As Exception
 
-                            End Try
-                        Next
+                                End Try
+                            Next
 
 
-                        RaiseEvent DebugMessage(Me, " > Snapshot erstellt (" & snapShotUUID & ")")
+                            RaiseEvent DebugMessage(Me, " > Snapshot erstellt (" & snapShotUUID & ")")
 
-                        ' XenServer snapshots carry is_a_template. It is cleared here, before the
-                        ' export starts.
-                        XenAPI.VM.set_is_a_template(Server.Session, SnapShotRef, False)
+                            ' XenServer snapshots carry is_a_template. It is cleared here, before the
+                            ' export starts.
+                            XenAPI.VM.set_is_a_template(Server.Session, SnapShotRef, False)
                         Catch exPrep As Exception
                             DestroyTaskQuietly(XenTask)
                             DestroySnapshot(SnapShotRef)

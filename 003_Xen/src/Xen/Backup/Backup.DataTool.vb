@@ -362,29 +362,29 @@ Public Class DataTool
         Dim result As New List(Of XENServer)
         Try
             Using cmd As New SQLiteCommand("SELECT * FROM SERVERS ORDER BY DisplayName, ServerName", Cnn)
-            If (Cnn.State <> ConnectionState.Open) Then
-                Cnn.Open()
-            End If
-            Using reader As SQLiteDataReader = cmd.ExecuteReader()
-            If reader.HasRows Then
-                While (reader.Read())
-                    Dim itemValue As XENServer = New XENServer()
-                    itemValue.ID = CInt(reader("ID"))
-                    itemValue.DisplayName = CStr(CheckNull(reader("DisplayName"), String.Empty))
-                    itemValue.ServerName = CStr(reader("ServerName"))
-                    itemValue.ServerPort = CInt(reader("ServerPort"))
-                    itemValue.ServerUserName = CStr(reader("ServerUserName"))
-                    ' A NULL password becomes an empty string before decryption. A NULL
-                    ' ServerName, ServerUserName or ServerPort makes the cast throw, and the
-                    ' returned list then holds only the servers read before that row.
-                    itemValue.ServerPassword = Security.DecryptPassword(CStr(CheckNull(reader("ServerPassword"), String.Empty)))
-                    itemValue.PoolServers = CStr(CheckNull(reader("PoolServers"), String.Empty))
-                    result.Add(itemValue)
-                End While
-            End If
-            reader.Close()
-            End Using
-            cmd.Dispose()
+                If (Cnn.State <> ConnectionState.Open) Then
+                    Cnn.Open()
+                End If
+                Using reader As SQLiteDataReader = cmd.ExecuteReader()
+                    If reader.HasRows Then
+                        While (reader.Read())
+                            Dim itemValue As XENServer = New XENServer()
+                            itemValue.ID = CInt(reader("ID"))
+                            itemValue.DisplayName = CStr(CheckNull(reader("DisplayName"), String.Empty))
+                            itemValue.ServerName = CStr(reader("ServerName"))
+                            itemValue.ServerPort = CInt(reader("ServerPort"))
+                            itemValue.ServerUserName = CStr(reader("ServerUserName"))
+                            ' A NULL password becomes an empty string before decryption. A NULL
+                            ' ServerName, ServerUserName or ServerPort makes the cast throw, and the
+                            ' returned list then holds only the servers read before that row.
+                            itemValue.ServerPassword = Security.DecryptPassword(CStr(CheckNull(reader("ServerPassword"), String.Empty)))
+                            itemValue.PoolServers = CStr(CheckNull(reader("PoolServers"), String.Empty))
+                            result.Add(itemValue)
+                        End While
+                    End If
+                    reader.Close()
+                End Using
+                cmd.Dispose()
             End Using
         Catch ex As Exception
         End Try
@@ -1066,31 +1066,31 @@ Public Class DataTool
 
         Try
             Using cmd As New SQLiteCommand("SELECT * FROM SERVERS WHERE ID=?", Cnn)
-            cmd.Parameters.Add("ServerID", DbType.Int32).Value = ServerID
-            If (Cnn.State <> ConnectionState.Open) Then
-                Cnn.Open()
-            End If
-            Using reader As SQLiteDataReader = cmd.ExecuteReader()
-            If reader.HasRows Then
-                While reader.Read()
-                    Dim itemValue As XENServer = New XENServer()
-                    itemValue.ID = CInt(reader("ID"))
-                    itemValue.DisplayName = CStr(CheckNull(reader("DisplayName"), String.Empty))
-                    itemValue.ServerName = CStr(reader("ServerName"))
-                    itemValue.ServerPort = CInt(reader("ServerPort"))
-                    itemValue.ServerUserName = CStr(reader("ServerUserName"))
-                    ' Here the password is not checked for NULL. A NULL makes CStr throw, and the
-                    ' method returns Nothing, as it does for an unknown ID.
-                    itemValue.ServerPassword = Security.DecryptPassword(CStr(reader("ServerPassword")))
-                    itemValue.PoolServers = CStr(CheckNull(reader("PoolServers"), String.Empty))
-                    ResultValue = itemValue
-                End While
-            Else
-                ResultValue = Nothing
-            End If
-            reader.Close()
-            End Using
-            cmd.Dispose()
+                cmd.Parameters.Add("ServerID", DbType.Int32).Value = ServerID
+                If (Cnn.State <> ConnectionState.Open) Then
+                    Cnn.Open()
+                End If
+                Using reader As SQLiteDataReader = cmd.ExecuteReader()
+                    If reader.HasRows Then
+                        While reader.Read()
+                            Dim itemValue As XENServer = New XENServer()
+                            itemValue.ID = CInt(reader("ID"))
+                            itemValue.DisplayName = CStr(CheckNull(reader("DisplayName"), String.Empty))
+                            itemValue.ServerName = CStr(reader("ServerName"))
+                            itemValue.ServerPort = CInt(reader("ServerPort"))
+                            itemValue.ServerUserName = CStr(reader("ServerUserName"))
+                            ' Here the password is not checked for NULL. A NULL makes CStr throw, and the
+                            ' method returns Nothing, as it does for an unknown ID.
+                            itemValue.ServerPassword = Security.DecryptPassword(CStr(reader("ServerPassword")))
+                            itemValue.PoolServers = CStr(CheckNull(reader("PoolServers"), String.Empty))
+                            ResultValue = itemValue
+                        End While
+                    Else
+                        ResultValue = Nothing
+                    End If
+                    reader.Close()
+                End Using
+                cmd.Dispose()
             End Using
         Catch ex As Exception
 
