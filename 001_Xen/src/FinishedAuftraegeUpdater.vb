@@ -14,7 +14,7 @@ Public Class FinishedAuftraegeUpdater
     Private _FinishedJobsGrid As DataGridViewX
     Private _FinishedJobsCounter As Integer = 0
     Private LastDataRequestID As Integer = 0
-    Private ShownJobIDs As New Dictionary(Of Integer, Boolean)
+    Private ShownJobIDs As New HashSet(Of Integer)
 
     ReadOnly Property FinishedJobsGrid() As DataGridViewX
         Get
@@ -148,7 +148,7 @@ Public Class FinishedAuftraegeUpdater
                     ' Rows arrive in ascending start order and each is inserted at the top, so the
                     ' latest job ends up first, matching the descending order of the full load.
                     For CopyCounter As Integer = 0 To ThrowOutData.Rows.Count - 1
-                        If ShownJobIDs.ContainsKey(CInt(ThrowOutData.Rows(CopyCounter).Item("ID"))) Then Continue For
+                        If ShownJobIDs.Contains(CInt(ThrowOutData.Rows(CopyCounter).Item("ID"))) Then Continue For
                         'Eine neue Zeile einfügen
                         _FinishedJobsGrid.Rows.Insert(0)
                         'In die neue Zeile die Daten übertragen
@@ -168,7 +168,7 @@ Public Class FinishedAuftraegeUpdater
     Private Sub UpdateGridRow(ByVal DataRow As DataRow, ByVal GridRow As DataGridViewRow)
         ' Shown IDs are recorded so that the periodic query adds each finished job to the grid
         ' only once.
-        ShownJobIDs(CInt(DataRow.Item("ID"))) = True
+        ShownJobIDs.Add(CInt(DataRow.Item("ID")))
 
         'Serverinformationen
         GridRow.Cells("Server").Value = DataRow.Item("ServerName")

@@ -189,8 +189,6 @@ Public Class SSHTool
 						End If
 						' The temp file is removed whether or not the restore succeeded.
 						response = Trim(SSHClientCMD.RunCommand("/bin/rm /home/statedb_backup.tmp"))
-
-						SSHClientCMD.Close()
 					Catch ex As Exception
 						LastRestoreResponse = ex.Message
 						Try
@@ -271,7 +269,6 @@ Public Class SSHTool
 							UploadStateDB_Force = True
 						End If
 						response = Trim(SSHClientCMD.RunCommand("/bin/rm /home/statedb_backup.tmp"))
-						SSHClientCMD.Close()
 					Catch ex As Exception
 						LastRestoreResponse = ex.Message
 						Try

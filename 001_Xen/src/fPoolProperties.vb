@@ -518,10 +518,6 @@ Public Class fPoolProperties
 
             myStreamReader.Close()
 
-            fs.Close()
-
-            fs.Dispose()
-
             Try
                 ' A failure to remove the task is ignored because the file is already complete.
                 XenAPI.Task.destroy(Me.Server.Session, TaskId)
