@@ -100,6 +100,19 @@ Public Class ServerTreeTests
     End Sub
 
     <Fact>
+    Public Sub EventListenerWhoseLoginFailsEndsWithoutEndingTheProgram()
+        Dim Node As XENBrowser.XenServerNode = CType(Tree.Nodes(0).Nodes(0), XENBrowser.XenServerNode)
+        Assert.True(Node.Login(False))
+        ' The server management saves another password while the node stays logged in.
+        Dim Saved As XENServer = Data.GetServerInfo(Node.Server.ID)
+        Saved.ServerPassword = "falsch"
+        Data.SaveServers(New List(Of XENServer) From {Saved})
+        Assert.True(Node.Login(True))
+        Dim Listener As Threading.Thread = GetType(XenEventManager).GetField("ListenerProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Node.EventManager)
+        Assert.True(Listener.Join(10000))
+    End Sub
+
+    <Fact>
     Public Sub PowerMenuStartsAndForcesOffAVMAndItsNodeFollowsToItsHostAndBack()
         Dim Pool As XENBrowser.XenPoolNode = Connect()
         Dim Node As XENBrowser.XenVMNode = CType(Child(Pool, "test01"), XENBrowser.XenVMNode), Ref As String = VMRef("test01")

@@ -74,10 +74,15 @@ Public Class XenEventManager
     Public Sub RegisterEvents()
         Dim al As String() = {"*"}
 
-        Session = MainApp.XenDataTool.GetServerInfo(ServerID).NewSession(0)
+        Try
+            Session = MainApp.XenDataTool.GetServerInfo(ServerID).NewSession(0)
 
 
-        [Event].register(Session, al)
+            [Event].register(Session, al)
+        Catch ex As Exception
+            ' An unreachable server or a refused login ends the listener before its loop.
+            Exit Sub
+        End Try
         While True
 
             If Listening Then
