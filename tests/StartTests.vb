@@ -65,6 +65,14 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub ServiceWhoseDatabaseCannotBeOpenedDoesNotStart()
+        XENBackupSettings.DatabaseForcedFile = Path.Combine(Folder, "fehlt", "database.db3")
+        Dim Service As New TestService
+        Assert.Throws(Of SQLiteException)(Sub() Service.Start())
+        Assert.False(Service.TimerFirstStart.Enabled)
+    End Sub
+
+    <Fact>
     Public Sub ProgramStartsWithANewDatabaseAndOpensItsMainWindow()
         MainApp.Setup()
         Assert.True(File.Exists(XENBackupSettings.DatabaseForcedFile))

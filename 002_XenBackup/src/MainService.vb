@@ -129,8 +129,10 @@ Public Class MainService
             RunServiceAsync()
 
         Catch ex As Exception
-            ' Any failure during start-up leaves the periodic timer off.
+            ' Any failure during start-up leaves both timers off, and the service does not start.
             Timer1.Enabled = False
+            TimerFirstStart.Enabled = False
+            Throw
         End Try
     End Sub
 
