@@ -169,6 +169,31 @@ Public Class ServerTreeTests
     End Sub
 
     <Fact>
+    Public Sub NewVMWhoseDiskIsGoneShowsTheErrorAndLeavesNoMachine()
+        Dim Db01 As String = VMRef("db01"), Disk = XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, Db01)(0))
+        XenAPI.VM.async_hard_shutdown(Session, Db01)
+        Assert.True(WaitFor(Db01, XenAPI.vm_power_state.Halted))
+        XenAPI.VM.destroy(Session, Db01)
+        Dim Shown As New List(Of String)
+        Using f As New fNewVM(CType(Child(Connect(), "xen1"), XENBrowser.XenServerNode)), T As New Windows.Forms.Timer With {.Interval = 300}
+            Dim Templates As ComboBox = f.Controls.Find("Templates", True).Single()
+            Templates.SelectedIndex = Templates.FindStringExact("Debian Wheezy 7.0 (64-bit)")
+            f.Controls.Find("tDisplayName", True).Single().Text = "neu01"
+            ' Another client removes the chosen disk before OK.
+            XenAPI.VDI.destroy(Session, Disk.opaque_ref)
+            AddHandler T.Tick, Sub()
+                                   For Each F2 In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.Visible AndAlso x IsNot f).ToList()
+                                       Shown.Add(F2.Text) : F2.Close()
+                                   Next
+                               End Sub
+            T.Start()
+            Assert.False(CBool(Run(f, "CreateVM")))
+        End Using
+        Assert.Equal({"Maschine anlegen"}, Shown)
+        Assert.False(XenAPI.VM.get_all_records(Session).Values.Any(Function(v) v.name_label = "neu01"))
+    End Sub
+
+    <Fact>
     Public Sub MoveVDIPutsTheDiskOfAHaltedVMOnTheTargetStorage()
         Dim Pool As XENBrowser.XenPoolNode = Connect()
         Dim Ref As String = VMRef("test01"), Vbd As XenAPI.VBD = XenAPI.VBD.get_record(Session, XenAPI.VM.get_VBDs(Session, Ref)(0))

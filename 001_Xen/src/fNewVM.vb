@@ -114,6 +114,7 @@ Public Class fNewVM
     Private Function CreateVM() As Boolean
         Dim oReturn As Boolean = False
         Cursor.Current = Cursors.WaitCursor
+        Dim vmref As XenRef(Of VM) = Nothing
 
         Try
 
@@ -154,7 +155,7 @@ Public Class fNewVM
             ThisVM.domid = -1
 
             ' Create VM
-            Dim vmref As XenRef(Of VM) = XenAPI.VM.create(Session, ThisVM)
+            vmref = XenAPI.VM.create(Session, ThisVM)
 
             ' Create VDI to Machine Reference
             Dim ThisVDI As VDI = TryCast(TryCast(cboVDI.SelectedItem, DummyItem).ValueObject, VDI)
@@ -187,13 +188,15 @@ Public Class fNewVM
             End If
 
             ' This line is reached only if every create call succeeds. Any exception leaves the
-            ' result False with no message, and OK_Button_Click then keeps the dialog open.
+            ' result False, and OK_Button_Click then keeps the dialog open.
             oReturn = True
         Catch ex As Exception
+            ' A machine that was already created goes again, so that OK does not make a second one.
+            If vmref IsNot Nothing Then XenAPI.VM.destroy(Session, vmref.opaque_ref)
+            MessageBox.Show(ex.Message, "Maschine anlegen", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
-        ' This sits after the Try block because the Catch swallows errors, so the cursor is reset
-        ' on both paths.
+        ' This sits after the Try block so the cursor is reset on both paths.
         Cursor.Current = Cursors.Default
 
         Return oReturn

@@ -306,6 +306,9 @@ Public Module Pool
                 Return Nothing
             Case "vm.snapshot"
                 Return Snapshot(r, a(2))
+            Case "vbd.create"
+                If a(1)("VDI") <> NULL Then Row("VDI", a(1)("VDI")) ' xapi refuses a VBD for a VDI that is gone
+                Return Add("VBD", FromStruct("VBD", a(1), Nothing))
             Case "vdi.copy"
                 Row("SR", a(2))
                 Return CopyVdi(r, a(2), False)
