@@ -100,6 +100,16 @@ Public Class ServerTreeTests
     End Sub
 
     <Fact>
+    Public Sub ServerManagementKeepsTheStoredPortWhenItsFieldHoldsNoNumber()
+        Using f As New fServers
+            Dim Port As Control = f.Controls.Find("txtPort", True).Single()
+            Port.Text = "abc"
+            Run(f, "UpdateServerInfo")
+            Assert.Equal(CStr(Server.Port), Port.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EventListenerWhoseLoginFailsEndsWithoutEndingTheProgram()
         Dim Node As XENBrowser.XenServerNode = CType(Tree.Nodes(0).Nodes(0), XENBrowser.XenServerNode)
         Assert.True(Node.Login(False))

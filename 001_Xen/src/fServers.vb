@@ -233,8 +233,8 @@ Public Class fServers
             aServer = CType(aButton.Tag, XENServer)
             aServer.DisplayName = Me.txtDisplayName.Text
             aServer.ServerName = Me.txtServer.Text
-            ' CInt throws on empty or non-numeric port text.
-            aServer.ServerPort = CInt(Me.txtPort.Text)
+            ' An empty or non-numeric port keeps the stored one, which UpdateView shows again.
+            If IsNumeric(Me.txtPort.Text) Then aServer.ServerPort = CInt(Me.txtPort.Text)
             aServer.ServerUserName = Me.txtUser.Text
             aServer.ServerPassword = Me.txtPwd.Text
             aButton.Tag = aServer
