@@ -270,6 +270,7 @@ Namespace XENBrowser
 
                     If TestNode.Nodes.Count > 0 Then
                         FoundNode = GetVMParentNode(TestNode, OpaqueRef)
+                        If FoundNode IsNot Nothing Then Exit For
                     End If
                 Next
 
