@@ -151,6 +151,7 @@ Public Class fManualBackup
 
         Catch ex As Exception
             back = False
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
         End Try
 
