@@ -16,7 +16,7 @@ Public Class AutoUpdate
         Const ini As String = "update.txt"
         Dim distfile As String
         s_Path = CStr(My.Computer.Registry.GetValue(KEY_PARENT, "UpdateRemotePath", Nothing))
-        If s_Path Is Nothing Then s_Path = "http://www.evrolor.example/updates/xenbackup/1.0/"
+        If s_Path Is Nothing Then s_Path = "https://www.evrolor.example/updates/xenbackup/1.0/"
         If Not s_Path.EndsWith("/") Then
             s_Path &= "/"
         End If

@@ -24,7 +24,7 @@ Public Class fGeneralConfig
         Me.cboPriority.SelectedIndex = CInt(XENBackupSettings.TaskPriority)
     End Sub
     Private _regRoot As String = "HKEY_LOCAL_MACHINE\Software\Evrolor\XENBackup"
-    Private _standardUpdateURL = "http://www.evrolor.example/updates/xenbackup/1.0/"
+    Private _standardUpdateURL = "https://www.evrolor.example/updates/xenbackup/1.0/"
     Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
         If SaveData() Then
             ' Setting DialogResult closes the modal dialog; on a failed save it stays open.
