@@ -78,6 +78,8 @@ Public Class MainServiceEmulator
             RunServiceAsync()
         Catch ex As Exception
             Timer1.Enabled = False
+            TimerFirstStart.Enabled = False
+            Throw
         End Try
     End Sub
 
