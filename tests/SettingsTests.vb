@@ -73,7 +73,7 @@ Public Class SettingsTests
     ''' <summary>Runs AutoUpdate in a domain of its own, where Application.ProductVersion is App's, and closes the box it shows.</summary>
     Public Class UpdateProbe
         Inherits MarshalByRefObject
-        Public Function Check(ByVal Url As String) As String
+        Public Function Check(ByVal Url As String, Optional ByVal Auto As Boolean = True) As String
             Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Evrolor\XENBackup", "UpdateRemotePath", Url)
             Dim Seen As String = String.Empty
             Dim T As New Windows.Forms.Timer With {.Interval = 300}
@@ -84,7 +84,7 @@ Public Class SettingsTests
                                    Next
                                End Sub
             T.Start()
-            Dim Result As Boolean = New AutoUpdate().checkForNewVersion(String.Empty, True)
+            Dim Result As Boolean = New AutoUpdate().checkForNewVersion(String.Empty, Auto)
             T.Stop()
             Return Result & "|" & Seen
         End Function
@@ -117,6 +117,8 @@ Public Class SettingsTests
                 Assert.Contains("Update verfügbar", Newer)
                 Body = "PRODUCT:XENBACKUP" & vbCrLf & "VERSION:1.0.0" & vbCrLf
                 Assert.Equal("False|", Probe.Check("http://127.0.0.1:" & Port & "/"))
+                ' A manual check that cannot reach its location tells so and keeps the program open.
+                Assert.Equal("False|App:OK", Probe.Check("http://127.0.0.1:" & StartTests.FreePort() & "/", False))
             Finally
                 AppDomain.Unload(Domain)
                 Http.Stop()

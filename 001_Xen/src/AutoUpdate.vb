@@ -91,7 +91,7 @@ Public Class AutoUpdate
             End If
         Catch ex As Exception
             If Not auto Then
-                returnValue = True
+                returnValue = False
                 MsgBox("There was a problem running the autoupdate." & vbCr & _
                        "Please contact [support@evrolor.example]" & vbCr & _
                        ex.Message, _
