@@ -159,16 +159,24 @@ Public Class ServerTreeTests
         Assert.True(WaitFor(Ref, XenAPI.vm_power_state.Running))
     End Sub
 
-    <Fact>
-    Public Sub NewVMFromATemplateGetsTheChosenFreeDisk()
-        Dim Db01 As String = VMRef("db01"), Disk = XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, Db01)(0))
+    ' Removes db01, so that its disk is the free one, and opens the new VM dialog on xen1 with a
+    ' template and the name "neu01" chosen.
+    Private Function NewVMDialog(ByRef Disk As XenAPI.XenRef(Of XenAPI.VDI)) As fNewVM
+        Dim Db01 As String = VMRef("db01")
+        Disk = XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, Db01)(0))
         XenAPI.VM.async_hard_shutdown(Session, Db01)
         Assert.True(WaitFor(Db01, XenAPI.vm_power_state.Halted))
         XenAPI.VM.destroy(Session, Db01)
-        Using f As New fNewVM(CType(Child(Connect(), "xen1"), XENBrowser.XenServerNode))
-            Dim Templates As ComboBox = f.Controls.Find("Templates", True).Single()
-            Templates.SelectedIndex = Templates.FindStringExact("Debian Wheezy 7.0 (64-bit)")
-            f.Controls.Find("tDisplayName", True).Single().Text = "neu01"
+        NewVMDialog = New fNewVM(CType(Child(Connect(), "xen1"), XENBrowser.XenServerNode))
+        Dim Templates As ComboBox = NewVMDialog.Controls.Find("Templates", True).Single()
+        Templates.SelectedIndex = Templates.FindStringExact("Debian Wheezy 7.0 (64-bit)")
+        NewVMDialog.Controls.Find("tDisplayName", True).Single().Text = "neu01"
+    End Function
+
+    <Fact>
+    Public Sub NewVMFromATemplateGetsTheChosenFreeDisk()
+        Dim Disk As XenAPI.XenRef(Of XenAPI.VDI) = Nothing
+        Using f As fNewVM = NewVMDialog(Disk)
             Dim ISOs As ComboBox = f.Controls.Find("ISOItems", True).Single()
             ISOs.SelectedIndex = ISOs.FindString("ISO library - ")
             Assert.True(CBool(Run(f, "CreateVM")))
@@ -180,15 +188,8 @@ Public Class ServerTreeTests
 
     <Fact>
     Public Sub NewVMWhoseDiskIsGoneShowsTheErrorAndLeavesNoMachine()
-        Dim Db01 As String = VMRef("db01"), Disk = XenAPI.VBD.get_VDI(Session, XenAPI.VM.get_VBDs(Session, Db01)(0))
-        XenAPI.VM.async_hard_shutdown(Session, Db01)
-        Assert.True(WaitFor(Db01, XenAPI.vm_power_state.Halted))
-        XenAPI.VM.destroy(Session, Db01)
-        Dim Shown As New List(Of String)
-        Using f As New fNewVM(CType(Child(Connect(), "xen1"), XENBrowser.XenServerNode)), T As New Windows.Forms.Timer With {.Interval = 300}
-            Dim Templates As ComboBox = f.Controls.Find("Templates", True).Single()
-            Templates.SelectedIndex = Templates.FindStringExact("Debian Wheezy 7.0 (64-bit)")
-            f.Controls.Find("tDisplayName", True).Single().Text = "neu01"
+        Dim Disk As XenAPI.XenRef(Of XenAPI.VDI) = Nothing, Shown As New List(Of String)
+        Using f As fNewVM = NewVMDialog(Disk), T As New Windows.Forms.Timer With {.Interval = 300}
             ' Another client removes the chosen disk before OK.
             XenAPI.VDI.destroy(Session, Disk.opaque_ref)
             AddHandler T.Tick, Sub()
